@@ -1,0 +1,90 @@
+namespace ASP
+{
+    using System;
+    using System.Runtime.CompilerServices;
+    using System.Web;
+
+    [CompilerGlobalScope]
+    public class global_asax : HttpApplication
+    {
+        private static bool __initialized;
+
+        public void Application_Start(global::System.Object sender, global::System.EventArgs e)
+        {
+        }
+
+        public void Application_End(global::System.Object sender, global::System.EventArgs e)
+        {
+        }
+
+        public void Application_Error(global::System.Object sender, global::System.EventArgs e)
+        {
+        }
+
+        public void Session_Start(global::System.Object sender, global::System.EventArgs e)
+        {
+        }
+
+        public void Session_End(global::System.Object sender, global::System.EventArgs e)
+        {
+        }
+
+        public void Application_OnBeginRequest(object sender, EventArgs e)
+        {
+            System.String sRequestedPage = "";
+            System.String sLoginPage = "";
+
+            sRequestedPage = Request.ApplicationPath+"/Login.aspx";
+            sLoginPage = Request.ApplicationPath+"/Login.aspx";
+
+            if (Request.FilePath != sRequestedPage)
+            {
+                if (Request.UrlReferrer == null)
+                {
+                    Response.Redirect(sLoginPage);
+                }
+                else
+                {
+                    Uri oLoginUri = new Uri(Request.Url, Request.ApplicationPath);
+                    if(!Request.UrlReferrer.AbsoluteUri.StartsWith(oLoginUri.ToString()))
+                    {
+                        Response.Redirect(sLoginPage);
+                    }
+                }
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCode()]
+        public global_asax() 
+        {
+            if ((!__initialized)) 
+            {
+                __initialized = true;
+            }
+        }
+
+        protected global::System.Web.Profile.DefaultProfile Profile
+        {
+            get
+            {
+                return ((global::System.Web.Profile.DefaultProfile)(this.Context.Profile));
+            }
+        }
+    }
+}
+
+namespace __ASP
+{
+    class FastObjectFactory_app_global_asax
+    {
+        private FastObjectFactory_app_global_asax()
+        {
+        }
+
+        public static object Create_ASP_global_asax()
+        {
+            object instance = new ASP.global_asax();
+            return instance;
+        }
+    }
+}
