@@ -11,6 +11,12 @@ Public Class CodeItemInteger
         Me.Separate = strSeparate
         Me.Place = intPlace
     End Sub
+    Public Sub New()
+        Me.New(String.Empty, 0)
+    End Sub
+    Public Sub New(ByRef strText As String, ByRef intCode As Integer)
+        Me.New(strText, intCode, False, DEFAULT_SEPARATE, 0)
+    End Sub
     Private mText As String
     Private mCode As Integer
     Private mTextWithCode As Boolean

@@ -29,6 +29,14 @@ Partial Public Class CodeItemString
         Me.Separate = strSeparate
     End Sub
 
+    Public Sub New()
+        Me.New(String.Empty, String.Empty)
+    End Sub
+
+    Public Sub New(ByRef strText As String, ByRef strCode As String)
+        Me.New(strText, strCode, String.Empty, False, DEFAULT_SEPARATE)
+    End Sub
+
     Public Property Code() As String
         Get
             Return Me.mCode
@@ -98,7 +106,7 @@ Partial Public Class CodeItemString
     End Property
 
     Public Function Clone() As CodeItemString
-        Return New CodeItemString(Me.Text, Me.Code, Me.TextWithCode, Me.Separate)
+        Return New CodeItemString(Me.Text, Me.Code, Me.CodeShow, Me.TextWithCode, Me.Separate)
     End Function
 
     ''' <summary>

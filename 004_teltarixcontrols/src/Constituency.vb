@@ -2258,7 +2258,7 @@ Public Class Constituency
             If term IsNot Nothing AndAlso term.Counting.Count > 0 Then
                 Dim strNames(term.Counting.Count - 1) As String
                 For i As Integer = 0 To term.Counting.Count - 1
-                    strNames(i) = DirectCast(term.Counting(i), CountingInfo).Name()
+                    strNames(i) = DirectCast(term.Counting(i), CountingInfo).Name
                 Next
                 Return strNames
             End If

@@ -281,7 +281,7 @@ Public Class ElectorCount
                 daListView = dbOperate.GetDataTable(commandText)
                 'テンポラリーの投票区コードは選挙人一覧画面表示対応投票区に設定する
                 For i = 0 To daListView.Rows.Count - 1
-                    aryListPollCode.Add(getString(daListView(i)("投票区コード")))
+                    aryListPollCode.Add(getString(daListView.Rows(i)("投票区コード")))
                 Next i
                 'Dispose
                 daListView.Dispose()

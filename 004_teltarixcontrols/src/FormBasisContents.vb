@@ -514,7 +514,7 @@ Partial Public Class FormBasisContents
             If strTermDate.Length > 0 AndAlso _
                AppGlobal.Format.TryParseDate(strTermDate, dayEki) = False Then
                 '生年月日入力不正
-                AppGlobal.Msg.Show(frmOwner, MessageID.SEARCHINF日付不正, "生年月日")
+                AppGlobal.Msg.Show((frmOwner), MessageID.SEARCHINF日付不正, "生年月日")
                 AppGlobal.Msg.mMsgScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "$('#txtBirthday').focus();")
                 Return False
             End If

@@ -96,7 +96,7 @@ Public Class MessageDialog
     Public Function ShowQuestion(ByVal frmOwner As Control, ByRef strMsgText As String, _
                                  ByRef bolFocusOK As Boolean) As String
         ' Defaults the icon to QUESTION. The next overload defaults bolNonFocus to False.
-        Return Me.ShowQuestion(frmOwner, strMsgText, bolFocusOK, MessageIconKind.QUESTION)
+        Return Me.ShowQuestion(frmOwner, strMsgText, bolFocusOK, MessageIconKind.SYS_QUESTION)
     End Function
 
     ''' <summary>

@@ -116,6 +116,7 @@ Public Class MessageSetting
             Next
             ary = Nothing
             Dim objMessage As MessageValue = New MessageValue(id, _
+                                                              MessageTypeCustomKind.GENERAL, _
                                                               getName(id), _
                                                               msg, _
                                                               getDefaultShowKind(id), _

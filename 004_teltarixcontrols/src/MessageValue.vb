@@ -74,16 +74,16 @@ Public Class MessageValue
         Select Case (Me.mShowKind(0))
             Case MessageShowKind.NONE
                 Me.mIconType(0) = MessageIconKind.NONE
-                Me.mSoundKind(0) = Global.SoundKind.NONE
+                Me.mSoundKind(0) = Global.teltarix.controls.SoundKind.NONE
             Case MessageShowKind.STATUSBAR
                 Me.mIconType(0) = MessageIconKind.NONE
-                Me.mSoundKind(0) = Global.SoundKind.NONE
+                Me.mSoundKind(0) = Global.teltarix.controls.SoundKind.NONE
             Case MessageShowKind.BOX_OK
                 Me.mIconType(0) = MessageIconKind.SYS_INFORMATION
-                Me.mSoundKind(0) = Global.SoundKind.SYSTEM_ASTERISK
+                Me.mSoundKind(0) = Global.teltarix.controls.SoundKind.SYSTEM_ASTERISK
             Case Else
                 Me.mIconType(0) = MessageIconKind.SYS_QUESTION
-                Me.mSoundKind(0) = Global.SoundKind.SYSTEM_QUESTION
+                Me.mSoundKind(0) = Global.teltarix.controls.SoundKind.SYSTEM_QUESTION
         End Select
         Me.mIconLocation(0) = String.Empty
         Me.mSoundLocation(0) = String.Empty

@@ -1180,19 +1180,21 @@ Partial Public Class SystemSetting
         '開票速報で日付チェックなし
         procCall.Add(New SetPropatyCall(AddressOf setAcceptDateNoCheck))
 
+        ' The nine settings below have no field, default or reader in this part of the program, so
+        ' there is no value to save and their writers stay out.
         '投開票速報：投票箱移動時に、投票所の受領者印とメモを消去する
-        procCall.Add(New SetPropatyCall(AddressOf setMoveVoteBoxEnable))
+        'procCall.Add(New SetPropatyCall(AddressOf setMoveVoteBoxEnable))
 
         ' The writers from here down are added for every role and for both values of
         ' mSystemBefore.
-        procCall.Add(New SetPropatyCall(AddressOf setAcceptAfterExcept))             ' 最新時点に変わっても除外したものは、そのままとする
-        procCall.Add(New SetPropatyCall(AddressOf setAcceptHomeInsUseRegistrant))    ' 在外投票人名簿を自治体統合後も継続使用するか
-        procCall.Add(New SetPropatyCall(AddressOf setAcceptFromPersonalInfo))        ' 最新人口情報を取込む
-        procCall.Add(New SetPropatyCall(AddressOf setAcceptEraTimeRegister))         ' 異動時に登録時点の資格と表記する
-        procCall.Add(New SetPropatyCall(AddressOf setAcceptFamlyName))               ' 世帯主氏名欄を変更保存する
-        procCall.Add(New SetPropatyCall(AddressOf setAccuDataAddEraDay))             ' 最新データ取込時に抹消年月日を自動登録する
-        procCall.Add(New SetPropatyCall(AddressOf setAccuDataOutputLabel))           ' 最新データ後にラベル出力
-        procCall.Add(New SetPropatyCall(AddressOf setAbsentChecker))                 ' 期日前投票者照合ツールの起動ボタン表示設定
+        'procCall.Add(New SetPropatyCall(AddressOf setAcceptAfterExcept))             ' 最新時点に変わっても除外したものは、そのままとする
+        'procCall.Add(New SetPropatyCall(AddressOf setAcceptHomeInsUseRegistrant))    ' 在外投票人名簿を自治体統合後も継続使用するか
+        'procCall.Add(New SetPropatyCall(AddressOf setAcceptFromPersonalInfo))        ' 最新人口情報を取込む
+        'procCall.Add(New SetPropatyCall(AddressOf setAcceptEraTimeRegister))         ' 異動時に登録時点の資格と表記する
+        'procCall.Add(New SetPropatyCall(AddressOf setAcceptFamlyName))               ' 世帯主氏名欄を変更保存する
+        'procCall.Add(New SetPropatyCall(AddressOf setAccuDataAddEraDay))             ' 最新データ取込時に抹消年月日を自動登録する
+        'procCall.Add(New SetPropatyCall(AddressOf setAccuDataOutputLabel))           ' 最新データ後にラベル出力
+        'procCall.Add(New SetPropatyCall(AddressOf setAbsentChecker))                 ' 期日前投票者照合ツールの起動ボタン表示設定
 
 
         process = ActionSavePropaty(dbOperate, procCall)

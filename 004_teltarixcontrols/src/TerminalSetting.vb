@@ -20,6 +20,11 @@ Public Class TerminalSetting
     ''' </summary>
     Public Const DEFAULT_NAME_KIND As SystemNameKindKind = SystemNameKindKind.COMPUTER
 
+    ''' <summary>復活可能回数</summary>
+    Public Enum ReactivationCountKind
+        NO_lIMIT
+    End Enum
+
 #End Region
 
 #Region "定数定義"
