@@ -139,7 +139,7 @@ Partial Public Class Login
         If Not Me.mCloseFlg Then
 
             If mProcessCheck And Not AppGlobal.System.SystemBefore Then
-                If AppGlobal.DB.GetSettingDatabaseKind <> DatabaseKind.DB設定でない Then
+                If AppGlobal.DB.GetSettingDatabaseKind <> DatabaseKind.None Then
 
                 End If
 
@@ -192,7 +192,7 @@ Partial Public Class Login
 
                     Select Case UsedTerminal
 
-                        Case CheckSettingKind.再設定なし
+                        Case CheckSettingKind.NEVER
                             If AppGlobal.DB.IsSetting Then
                                 mReadOnlyFlg = True
                                 ShowErrorBox(Nothing, "データベース接続の設定が行われていません。")
@@ -201,7 +201,7 @@ Partial Public Class Login
 
                             End If
 
-                        Case CheckSettingKind.初期選択再設定
+                        Case CheckSettingKind.ALWAYS
                             If Not AppGlobal.DB.IsSetting Then
 
                             Else
@@ -324,6 +324,7 @@ Partial Public Class Login
         ' アカウント設定画面へ
         If lLoginID.Equals(SET_ACCOUNT_ID) Then
             Response.Redirect("SettingUserAccount.aspx", False)
+            Exit Sub
         End If
 
         ' 画面からパスワードの取り出し
@@ -332,7 +333,7 @@ Partial Public Class Login
         lErr = Nothing        
         Try
             ' ログインチェック(とユーザー情報取得)
-            mDic = AppGlobal.User.Login(lLoginID, lPassword, AppGlobal.DB, Not AppGlobal.System.LoginPasswordOmit)
+            mDic = AppGlobal.User.Login(lLoginID, lPassword, AppGlobal.DB, AppGlobal.System.LoginPasswordOmit)
 
         Catch exLogin As MessageDialogErrorException
             lErr = exLogin
@@ -367,7 +368,7 @@ Partial Public Class Login
             End If
         Else
 
-            If AppGlobal.Terminal.SystemNameKind = SystemNameKindKind.監視モニタ Then
+            If AppGlobal.Terminal.SystemNameKind = SystemNameKindKind.LOGONUSER Then
                 Try
                     AppGlobal.Terminal.GetSetting(AppGlobal.DB)
 
@@ -504,7 +505,7 @@ Partial Public Class Login
 
                     End If
 
-                ElseIf AppGlobal.System.SystemNameKind = SystemNameKindKind.監視モニタ Then
+                ElseIf AppGlobal.System.SystemNameKind = SystemNameKindKind.LOGONUSER Then
                     
                     txtLoginID.Enabled = True
                     txtPassword.Enabled = True
@@ -550,7 +551,7 @@ Partial Public Class Login
         result = True
 
         Select Case dbKind
-            Case DatabaseKind.DB設定でない
+            Case DatabaseKind.None
                 tmpPath = HttpContext.Current.Server.MapPath("")
 
                 AppGlobal.System.ErrorLogDirPath = tmpPath & "\log"
