@@ -1,16 +1,23 @@
 ''' <summary>
 ''' The application served as start.sh serves it (stand-in, fastcgi-mono-server4, nginx), on free ports, over a copy of the
-''' web root whose web.config points at this host's stand-in, on a temporary database loaded with Tests/Data/app-data.sql.
+''' web root whose web.config points at this host's stand-in, on a temporary database loaded with Tests/Data/app-data.sql
+''' and the data files a test class adds.
 ''' </summary>
 Public Class AppHost
     Implements IDisposable
 
-    Public ReadOnly Database As New StandIn(StandIn.FreePort(), IO.File.ReadAllText(IO.Path.Combine(StandIn.Root, "Tests/Data/app-data.sql")))
-    Public ReadOnly WebRoot As String = IO.Path.Combine(Database.Folder, "web")
+    Public ReadOnly Database As StandIn
+    Public ReadOnly WebRoot As String
     Public ReadOnly BaseUrl As String
     Private ReadOnly mStart As Process
 
     Public Sub New()
+        Me.New(New String() {})
+    End Sub
+
+    Protected Sub New(ByVal dataFiles As String())
+        Database = New StandIn(StandIn.FreePort(), {"app-data.sql"}.Concat(dataFiles).Select(Function(f) IO.File.ReadAllText(IO.Path.Combine(StandIn.Root, "Tests/Data", f))).ToArray())
+        WebRoot = IO.Path.Combine(Database.Folder, "web")
         Dim source As String = IO.Path.Combine(StandIn.Root, "005_part/src")
         IO.Directory.CreateDirectory(WebRoot)
         For Each entry As String In IO.Directory.GetFileSystemEntries(source)
@@ -57,9 +64,4 @@ Public Class AppHost
         mStart.WaitForExit(30000)
         Database.Dispose()
     End Sub
-End Class
-
-<CollectionDefinition("app")>
-Public Class AppCollection
-    Implements ICollectionFixture(Of AppHost)
 End Class

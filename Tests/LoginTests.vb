@@ -1,6 +1,6 @@
 ''' <summary>The Login page's jobs, over HTTP against the application as start.sh serves it.</summary>
-<Collection("app")>
 Public Class LoginTests
+    Implements IClassFixture(Of AppHost)
 
     Private ReadOnly mHost As AppHost
 
