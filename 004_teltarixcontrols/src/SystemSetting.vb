@@ -685,6 +685,29 @@ Partial Public Class SystemSetting
             mAcceptWideButtonEnabled(1) = value
         End Set
     End Property
+    ''' <summary>
+    ''' Plain Booleans like mSystemBefore: no setting row holds them, so they keep False unless set.
+    ''' AcceptMovedNoneMessage turns on the moved-voter warning on the accept page;
+    ''' AcceptDeputySetCommon writes the voting method together with the proxy columns.
+    ''' </summary>
+    Private mAcceptMovedNoneMessage As Boolean
+    Property AcceptMovedNoneMessage As Boolean
+        Get
+            Return mAcceptMovedNoneMessage
+        End Get
+        Set(ByVal value As Boolean)
+            mAcceptMovedNoneMessage = value
+        End Set
+    End Property
+    Private mAcceptDeputySetCommon As Boolean
+    Property AcceptDeputySetCommon As Boolean
+        Get
+            Return mAcceptDeputySetCommon
+        End Get
+        Set(ByVal value As Boolean)
+            mAcceptDeputySetCommon = value
+        End Set
+    End Property
     Property AcceptTransMessage As Boolean
         Get
             Return mAcceptTransMessage(0)

@@ -16,70 +16,13 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.WebControls.WebControl
 Imports SELVOTE5Doc.SELVOTEDAC.BASE
 
-Partial Public Class A11_AcceptCard
-    Inherits FormBasisAccept
+Partial Public Class Accept
 
 #Region "変数"
-    Private mCheckListBefore As Boolean
-    Private mAcceptVoteBefore As Boolean
-
-    Private Const ACCEPT_TEXT As String = "受付"
-
-    Protected CANCEL_ENABLED_投票状態() As String
-    Protected CANCEL_ENABLED_投票状態_MESSAGE As MessageID
-    '各選挙の投票所表示を行うか
-    Protected SHOW_POLLING_PLACE As Boolean
-    Protected CtlPreAcceptFocus As System.Web.UI.Control
-    Protected IsHasEnabledElection As Boolean
-
-    Private mFormJournal As Journal
-    Private mTxtBarcode As TextBox
-    Private mTxtListNumberEnd As TextBox
-    Private mLstJournalData As ArrayList
-    Private mCurrentSearchCondSqlWhere As String
-    Private mCurrentSearchCondSqlOrder As String
-
-    Private mSavedLocalVoterInfo As Boolean
-
-    '検索が一発で行われたかどうか
-    Private mSearchResultOne As Boolean
-
-    ''' <summary>
-    ''' Male and female counts per election, indexed in step with the election list used to fill
-    ''' them.
-    ''' </summary>
-    Private mVoteCountM() As Integer
-    Private mVoteCountF() As Integer
-    Private mElections() As ElectionData
 
 #End Region
 
 #Region "コントロール"
-    Protected WithEvents LblArea As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents LblVotePlace As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtPollsCode As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtBookNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtPageNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtLineNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtGenderCode As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtExeDayID As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtNameKana As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtNameKanji As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblNameKanji As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtBirthday As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtGender As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblGender As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents grdElectionList As Global.System.Web.UI.WebControls.GridView
-    Protected WithEvents grdVoteList As Global.System.Web.UI.WebControls.GridView
-    Protected WithEvents txtAcceptDay As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents pnlWay As Global.System.Web.UI.WebControls.Panel
-    Protected WithEvents imgAccept As Global.System.Web.UI.WebControls.Image
-    Protected WithEvents btnAccept As Global.System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn5 As Global.System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn9 As Global.System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn10 As Global.System.Web.UI.WebControls.LinkButton
-    Protected WithEvents tblJournal As Global.System.Web.UI.WebControls.Table
-    Protected WithEvents divJournal As Global.System.Web.UI.HtmlControls.HtmlGenericControl
 #End Region
 
     Protected Overridable Overloads Sub Initialize(ByRef strFileNameBG As String, ByRef frmOwner As Control, ByRef intFormIndex As Integer)
@@ -87,7 +30,7 @@ Partial Public Class A11_AcceptCard
         ' rebuilds the page state from Session.
         If IsPostBack = True Then Exit Sub
 
-        State = FormAcceptStateKind.None
+        State = FormAcceptStateKind.UNINITIALIZE
         IsAccept = False
 
         IsHasEnabledElection = False
@@ -109,7 +52,7 @@ Partial Public Class A11_AcceptCard
         ' provisional-registration kinds cannot change the acceptance date.
         If AppGlobal.System.SystemBefore = False And AppGlobal.System.AcceptDateNoCheck = True Then
             '選挙前でなければ
-            If Me.Index = FormAcceptKind.当日 Or Me.Index = FormAcceptKind.当日_追加 Or Me.Index = FormAcceptKind.当日_転入 Or Me.Index = FormAcceptKind.当日_有権_市内 Or Me.Index = FormAcceptKind.仮登録_一括_当日 Or Me.Index = FormAcceptKind.仮登録_一括 Or Me.Index = FormAcceptKind.仮登録 Or Me.Index = FormAcceptKind.仮登録_18_仮齢確認 Or Me.Index = FormAcceptKind.仮登録_追加情報 Then
+            If Me.Index = FormIndex.当日_投票 Or Me.Index = FormIndex.当日_追加 Or Me.Index = FormIndex.当日_転入 Or Me.Index = FormIndex.当日_有権_市内 Or Me.Index = FormIndex.仮登録_一括_当日 Or Me.Index = FormIndex.仮登録_一括 Or Me.Index = FormIndex.仮登録 Or Me.Index = FormIndex.仮登録_18_仮齢確認 Or Me.Index = FormIndex.仮登録_追加情報 Then
                 If TxtAcceptCheckDay IsNot Nothing Then
                     TxtAcceptCheckDay.ReadOnly = True
                 End If
@@ -185,7 +128,7 @@ Partial Public Class A11_AcceptCard
 
         'ClientのTimerを開始する
         '*** 開始メッセージ ***
-        AppGlobal.Msg.Show(Me, MessageID.MSG4006, ACCEPT_TEXT, True)
+        AppGlobal.Msg.Show(Me, MessageID.OTHERQUSバーコード検索による破棄確認, ACCEPT_TEXT, True)
 
         ' A single quote would end the single-quoted JavaScript string that holds the message, so
         ' each one is sent as "@1" instead.
@@ -201,8 +144,8 @@ Partial Public Class A11_AcceptCard
         Call ClearControls()
 
         ' The state moves to Initialized only if nothing above has already set one.
-        If Me.State = FormAcceptStateKind.None Then
-            Me.State = FormAcceptStateKind.Initialized
+        If Me.State = FormAcceptStateKind.UNINITIALIZE Then
+            Me.State = FormAcceptStateKind.NODATA
         End If
     End Sub
 
@@ -286,7 +229,7 @@ Partial Public Class A11_AcceptCard
         ' counts include.
         Me.CANCEL_ENABLED_投票状態 = {"7", "1", "3"}
 
-        CANCEL_ENABLED_投票状態_MESSAGE = MessageID.MSG2608
+        CANCEL_ENABLED_投票状態_MESSAGE = MessageID.ACCEPTINF取消当日以外
 
         Me.FORM_ACCEPT_KIND = FormBasisAcceptBase.AcceptKind.当日
 
@@ -300,7 +243,7 @@ Partial Public Class A11_AcceptCard
 
         ' Index and TxtAcceptCheckDay must both be set before the base Initialize runs. That
         ' overload reads them to decide whether the acceptance date is read-only.
-        Me.Index = FormAcceptKind.当日
+        Me.Index = FormIndex.当日_投票
 
         '基本動作初期化の実行
         Me.Initialize("当日BG", Me, Me.Index)
@@ -353,7 +296,7 @@ Partial Public Class A11_AcceptCard
                 Me.btn10.Attributes.Add("class", "btn")
                 Me.SetBtnEnable(btn10, True)
             Else
-                If Me.FormState = FormAcceptStateKind.Accepted Then
+                If Me.FormState = FormAcceptStateKind.DATA Then
                     '投票所出力ボタン押せるに変更
                     Me.btn10.Attributes.Add("class", "btn")
                     Me.SetBtnEnable(btn10, True)

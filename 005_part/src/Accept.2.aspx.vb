@@ -2,7 +2,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
 Partial Public Class Accept
-    Inherits FormBasisAccept
 
     Implements System.Web.SessionState.IRequiresSessionState
 
@@ -10,7 +9,7 @@ Partial Public Class Accept
 
         Dim result As Boolean
 
-        If MyBase.State <> FormAcceptStateKind.FormAcceptStateKind_Registering Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             result = False
             Exit Function
         End If
@@ -19,7 +18,7 @@ Partial Public Class Accept
 
         '要素の選択を確認
         If Not acceptNeedSelectElection() Then
-            AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPTINF_2600)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消不可画面)
             strScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "")
             ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2600", strScript, True)
             result = False
@@ -28,7 +27,7 @@ Partial Public Class Accept
 
         '投票情報がない場合終了
         If DataVoteInfo.Rows.Count < 1 Then
-            AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPTINF_2601)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消投票未実行)
             strScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "")
             ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2601", strScript, True)
             result = False
@@ -50,7 +49,7 @@ Partial Public Class Accept
             Dim drVoteInfo() As DataRow
 
             '選択した選挙の投票情報をDataRowオブジェクト配列へ設定
-            Dim intElectID As Integer = ElectionState(intIndex).Election.ID()
+            Dim intElectID As Integer = ElectionState(intIndex).Election.ID
             ' Grid row index equals the ElectionState index. The filter keeps rows for this
             ' election that are not yet cancelled.
             strThisSql = "[選挙ID]=" & intElectID.ToString() & " AND [取消日時] IS NULL"
@@ -58,7 +57,7 @@ Partial Public Class Accept
                 drVoteInfo = DataVoteInfo.Select(strThisSql)
                 '選択した選挙の投票情報がない場合エラー
                 If drVoteInfo.Length < 1 Then
-                    AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPTINF_2252)
+                    AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF不可選挙選択取消)
                     strScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "")
                     ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2252", strScript, True)
                     bolResult = False
@@ -110,7 +109,7 @@ Partial Public Class Accept
 
         '該当がない場合終了
         If bolResult AndAlso intIndexList.Count < 1 Then
-            AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPTINF_2250)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF選挙未選択)
             strScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "")
             ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2250", strScript, True)
             bolResult = False
@@ -131,7 +130,7 @@ Partial Public Class Accept
 
                 Dim strText As String = btn9.Text
                 Dim strMsgText As String = strText.Substring(strText.Length - 2)
-                AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPT2056, strMsgText)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTQUS取消実施, strMsgText)
                 strSetting = AppGlobal.Msg.mMsgScript
                 ' Swaps the empty dialog callback for one that refocuses the textbox whose ID is
                 ' held in session when the user declines. Session("SELECT_TEXTBOX_ID") must be
@@ -186,7 +185,7 @@ Partial Public Class Accept
                     Dim dataKeyList As ArrayList = New ArrayList()
                     For intIndex As Integer = 0 To intIndexList.Count - 1
                         Dim intElectionIdx As Integer = CInt(intIndexList(intIndex))
-                        Dim intElectID As Integer = ElectionState(intElectionIdx).Election.ID()
+                        Dim intElectID As Integer = ElectionState(intElectionIdx).Election.ID
                         Dim strThisSql As String
                         ' Matching 処理ID as well as 投票状態 '2' targets the exact row validated in the
                         ' first loop.
@@ -245,7 +244,7 @@ Partial Public Class Accept
                         End Try
                         '投票情報更新
                         If Not dataKeyList.Count > 0 Then Continue For
-                        bolResult = AcceptUpdateData(dataKeyList, checkAcceptList, keyList, intIndexList, Nothing)
+                        bolResult = AcceptUpdateData(dataKeyList, checkAcceptList, keyList, intIndexList)
                         If Not bolResult Then Exit For
                     Next
                     dataKeyList.Clear()
@@ -264,7 +263,7 @@ Partial Public Class Accept
         intVoteProcessNumList = Nothing
 
         If bolResult Then
-            AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPTINF_2014)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消完了)
             strScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "")
             ' Releases the screen lock applied by the confirmation script.
             ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2014", strScript & "SetUnLockScreen('lockid');", True)
@@ -304,7 +303,7 @@ Partial Public Class Accept
             ' enabled for display fails the check, and its message includes ACCEPT_TEXT.
             If intIndex >= 0 And intIndex < ElectionState.Length Then
                 If Not ElectionState(intIndex).ShowEnabledState Then
-                    AppGlobal.Msg.Show(Me, MessageID.ID_ACCEPTINF_2251, ACCEPT_TEXT)
+                    AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF不可選挙選択, ACCEPT_TEXT)
                     bolResult = False
                     Exit For
                 Else

@@ -1,36 +1,15 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Partial Class a
-    Inherits FormBasisAccept
+Partial Public Class Accept
     Implements System.Web.SessionState.IRequiresSessionState
 
 #Region "定数"
-    Private Const ACCEPT_TEXT As String = "受付" 'メッセージ表示用（どの画面で確認ダイアログを表示させるか？）
 #End Region
 
 #Region "画面設計"
 #Region "オブジェクト定義"
-    Protected WithEvents txtPollsCode As TextBox
-    Protected WithEvents txtBookNum As TextBox
-    Protected WithEvents txtPageNum As TextBox
-    Protected WithEvents txtLineNum As TextBox
-    Protected WithEvents txtGenderCode As TextBox
-    Protected WithEvents txtExeDayID As TextBox
-    Protected WithEvents txtExecuteDay As TextBox
-    Protected WithEvents txtNameKana As TextBox
-    Protected WithEvents txtNameKanji As TextBox
-    Protected WithEvents txtBirthday As TextBox
-    Protected WithEvents txtGender As TextBox
-    Protected WithEvents grdElectionList As GridView
-    Protected WithEvents grdVoteList As GridView
 
-    Protected WithEvents btn2 As LinkButton
-    Protected WithEvents btn3 As LinkButton
-    Protected WithEvents btn6 As LinkButton
-    Protected WithEvents btn7 As LinkButton
-    Protected WithEvents btn10 As LinkButton
-    Protected WithEvents btn11 As LinkButton
 #End Region
 
 #End Region
@@ -180,43 +159,7 @@ Partial Class a
 
 #Region " 変数 "
 
-    ''' <summary> FocusをSELECT_TEXTBOX_IDに設定する場合、True </summary>
-    Protected FOCUS_DEFAULT_BARCODE As Boolean
 
-    ''' <summary> 
-    ''' ボタンコントロール上でのキー押下回数
-    ''' </summary>
-    ''' <remarks>
-    ''' <para>バーコードリーダーの読み取り（連続入力）検知に使用</para>
-    ''' </remarks>
-    Private mAcceptButtonKeyCount As Integer
-
-    ''' <summary> 
-    ''' 時間（最後にボタンコントロール上で押されたキーの時間）
-    ''' </summary>
-    ''' <remarks>
-    ''' <para>バーコードリーダーの読み取り（連続入力）検知に使用</para>
-    ''' </remarks>
-    Private mAcceptButtonKeyTime As Date
-
-    Private mVoteCountM() As Integer
-    Private mVoteCountF() As Integer
-
-
-    ''' <summary>
-    ''' ConfirmClear and ConfirmVoteNum are also written by name in the client scripts below, so
-    ''' renaming a constant means changing those strings too.
-    ''' </summary>
-    Protected Const C_ACCEPTINFO As String = "AcceptInfo"
-    Protected Const C_REJECTINFO As String = "RejectInfo"
-    Protected Const C_REJECTVALUE As String = "RejectValue"
-    Protected Const C_CANCELINFO As String = "CancelInfo"
-    Protected Const C_SEARCHKIND As String = "SearchKind"
-    Protected Const C_ACCEPTKIND As String = "AcceptKind"
-    Protected Const C_CONFIRMCLEAR As String = "ConfirmClear"
-    Protected Const C_CONFIRMCLEARNUM As String = "ConfirmClearNum"
-    Protected Const C_CONFIRMVOTENUM As String = "ConfirmVoteNum"
-    Protected Const C_SHOWMEMO As String = "ShowMemo"
 #End Region
 
 #Region "ボタン"
@@ -244,13 +187,13 @@ Partial Class a
         ' accepted. A missing, empty or "false" ConfirmClear cookie shows the dialog. Any other
         ' value means the user already confirmed, so the flow jumps to Title and the search is
         ' cleared.
-        If AppGlobal.System.AcceptClearAttention = True AndAlso (Me.State = FormAcceptStateKind.受付中 And Me.IsAccept = False) Then
+        If AppGlobal.System.AcceptClearAttention = True AndAlso (Me.State = FormAcceptStateKind.DATA And Me.IsAccept = False) Then
             If Request.Cookies(C_CONFIRMCLEAR) Is Nothing OrElse Request.Cookies(C_CONFIRMCLEAR).Value.Length = 0 Then
 
             ElseIf Not Request.Cookies(C_CONFIRMCLEAR).Value.Equals("false") Then
                 GoTo Title
             End If
-            AppGlobal.Msg.Show(Me, MessageID.QUS_4000, ACCEPT_TEXT, btnText, True)
+            AppGlobal.Msg.Show(Me, MessageID.OTHERQUS画面消去確認F3, ACCEPT_TEXT, btnText, True)
             ActionScript = AppGlobal.Msg.mMsgScript
             If sender.Equals(btn2) Then
                 ActionScript = ActionScript.Replace("function(r) {}", "function(r) {if (r == false) {$('#btn2').focus();}}")
@@ -292,10 +235,10 @@ Title:
         If sender.Equals(btn2) Then
             ClearControls()
             txtBirthday.Focus()
-            Me.State = FormAcceptStateKind.選挙人検索
+            Me.State = FormAcceptStateKind.NODATA
         ElseIf sender.Equals(btn3) Then
             ClearControls()
-            Me.State = FormAcceptStateKind.選挙人検索
+            Me.State = FormAcceptStateKind.NODATA
             searchActionScript = String.Empty
             searchActionScript = "$(function(){setTimeout(function(){$('#txtNameKana').focus()},50)});"
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "setFocus", searchActionScript, True)
@@ -370,7 +313,7 @@ Title:
                 Session.Remove("NEED_COUNTING")
 
                 ClearControls()
-                Me.State = FormAcceptStateKind.選挙人検索
+                Me.State = FormAcceptStateKind.NODATA
 
                 grdElectionList.Visible = False
                 grdVoteList.Visible = True
@@ -451,7 +394,7 @@ Title:
 
         Button_PreClick(sender, e)
 
-        MyBase.DoCanecl(mVoteCountM, mVoteCountF)
+        Me.DoCanecl(mVoteCountM, mVoteCountF)
 
         ScriptManager.RegisterStartupScript(Me, Me.GetType(), "S_UNLOCK", "SetUnLockScreen('lockid');", True)
     End Sub
@@ -466,7 +409,7 @@ Title:
         grdElectionList.Visible = True
         grdVoteList.Visible = False
 
-        Dim kind As SearchKind = SearchKind.受付番号
+        Dim kind As SearchKind = SearchKind.名簿番号 Or SearchKind.カナ氏名
 
         Dim bClear As Boolean
         ' 選挙人番号 is used only when SEARCH_選挙人属性1 is set and every search field is blank. Otherwise
@@ -484,7 +427,7 @@ Title:
             If bClear = True Then bClear = txtNameKanji.Text.Trim.Length = 0
             If bClear = True Then bClear = txtGender.Text.Trim.Length = 0
             If bClear = True Then
-                kind = SearchKind.選挙人番号
+                kind = SearchKind.選挙人属性
             End If
         End If
 
@@ -505,16 +448,16 @@ Title:
                     Me.traceActionLog("バーコード検索", e)
 
                     kind = SearchKind.バーコード
-                Case SearchKind.本人謄本番号
+                Case SearchKind.名簿番号
                     Me.traceActionLog("名簿番号入力による検索", e)
 
-                    kind = SearchKind.本人謄本番号
+                    kind = SearchKind.名簿番号
                 ' KeyKind values share this Select with SearchKind values, so they must not
                 ' coincide with any SearchKind value.
                 Case KeyKind.氏名検索, KeyKind.検索
                     Me.traceActionLog("(キー入力によるボタンクリックと同等の処理実施)", e)
 
-                    kind = SearchKind.ENTER
+                    kind = SearchKind.名簿番号 Or SearchKind.カナ氏名
             End Select
         Else
             ' A cookie-driven postback comes from a key press and is logged through
@@ -577,7 +520,7 @@ Title:
             mAcceptButtonKeyCount = 0
 
             If bool Then
-                AppGlobal.Msg.Show(Me, MessageID.IMF_4005, ACCEPT_TEXT, True)
+                AppGlobal.Msg.Show(Me, MessageID.OTHERINFバーコード読取受付, ACCEPT_TEXT, True)
                 ScriptManager.RegisterStartupScript(Me, Me.GetType(), "OTHERINF_4005", AppGlobal.Msg.mMsgScript, True)
 
                 Exit Sub
@@ -606,11 +549,11 @@ Title:
         Button_PreClick(sender, e)
 
         ' The household list is searched only while a voter is open for reception.
-        If Me.State <> FormAcceptStateKind.受付中 Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             Exit Sub
         End If
 
-        actionSearch(SearchKind.世帯一覧)
+        actionSearch(SearchKind.世帯コード)
 
 
         ScriptManager.RegisterStartupScript(Me, Me.GetType(), "S_UNLOCK", "SetUnLockScreen('lockid');", True)
@@ -669,10 +612,10 @@ Title:
         Else
             ' Any AcceptClear value other than the two below returns an empty ID.
             Select Case AppGlobal.System.AcceptClear
-                Case AcceptClearKind.氏名から
+                Case AcceptClearKind.KANA
                     sTextboxId = txtNameKana.ID
 
-                Case AcceptClearKind.全て
+                Case AcceptClearKind.BIRTHDAY
                     sTextboxId = txtNameKana.ID
 
             End Select

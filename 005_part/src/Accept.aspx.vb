@@ -6,7 +6,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 
-Partial Class FormAccept
+Partial Public Class Accept
     Inherits FormBasisAccept
     Implements System.Web.SessionState.IRequiresSessionState
 
@@ -73,6 +73,8 @@ Partial Class FormAccept
     Protected SHOW_PERSON_NUMBER As Boolean
     ' 投票所を表示するか
     Protected SHOW_POLLING_PLACE As Boolean
+    ' 書類呈示（引続居住証明）のメッセージを使用するか
+    Protected MESSAGE_ENABLED_書類呈示引続居住証明 As Boolean = True
 
     ' 初期選択フォーカス
     Protected CtlPreAcceptFocus As Control
@@ -172,6 +174,9 @@ Partial Class FormAccept
 
     ' 検索結果が1件の時
     Private mSearchResultOne As Boolean
+
+    ' 引続居住証明の提示が必要な時（Session("NEED_COUNTING")へ保存）
+    Private NeedContinuing As Boolean
 
     ''' <summary>
     ''' Nothing until assigned in the current request.

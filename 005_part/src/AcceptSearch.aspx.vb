@@ -1,23 +1,6 @@
 Imports System.Web.UI.WebControls
 
-Partial Public Class AcceptSearch
-    Inherits FormBasisAccept
-
-    Protected SEARCH_DEFAULT_SELECT As Boolean
-
-    Private mVoteCountM() As Integer
-    Private mVoteCountF() As Integer
-
-    Protected WithEvents txtPollsCode As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtBookNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtPageNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtLineNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtGenderCode As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtExeDayID As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtExecuteDay As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblTownName As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents grdElectionList As Global.System.Web.UI.WebControls.GridView
-    Protected WithEvents txtAcceptDay As Global.System.Web.UI.WebControls.TextBox
+Partial Public Class Accept
 
 #Region "データ表示"
 
@@ -152,14 +135,14 @@ Partial Public Class AcceptSearch
                     datDate = Date.MinValue
 
                     Select Case staElections(intRowIndex).VoteState
-                        Case VoteStateKind.Void _
-                            , VoteStateKind.Shortage _
-                            , VoteStateKind.BeDelivered _
-                            , VoteStateKind.BeRejected
+                        Case VoteStateKind.交付無効 _
+                            , VoteStateKind.受理 _
+                            , VoteStateKind.交付 _
+                            , VoteStateKind.受理無効
 
                             datDate = Me.GetDate(aryVoteInfo(0)("不在交付日"))
 
-                        Case VoteStateKind.AlreadyReturn
+                        Case VoteStateKind.返票
 
                             ' Here the issue date appears only when the acceptance kind does not
                             ' start with "0". Below, the same test picks the vote date over the
@@ -176,28 +159,28 @@ Partial Public Class AcceptSearch
                     If Date.Compare(datDate, Date.MinValue) > 0 Then
 
                         ''交付日
-                        aryData(8) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.EraName)
+                        aryData(8) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.NORMAL)
 
                     End If
 
                     datDate = Date.MinValue
 
                     Select Case staElections(intRowIndex).VoteState
-                        Case VoteStateKind.Shortage _
-                            , VoteStateKind.BeRejected
+                        Case VoteStateKind.受理 _
+                            , VoteStateKind.受理無効
                             '不在受理日
                             datDate = Me.GetDate(aryVoteInfo(0)("不在受理日"))
 
-                        Case VoteStateKind.AlreadyElecVote
+                        Case VoteStateKind.期日前
                             '投票日
                             datDate = Me.GetDate(aryVoteInfo(0)("投票日"))
 
-                        Case VoteStateKind.AlreadyKeepVote
+                        Case VoteStateKind.当日
                             '投票処理日時
                             datDate = Me.GetDate(aryVoteInfo(0)("投票処理日時"))
 
-                        Case VoteStateKind.AlreadyVoted _
-                        , VoteStateKind.AlreadyReturn
+                        Case VoteStateKind.拒否 _
+                        , VoteStateKind.返票
 
 
                             If staElections(intRowIndex).AcceptKind.Substring(0, 1).Equals("0") Then
@@ -215,12 +198,12 @@ Partial Public Class AcceptSearch
                     If Date.Compare(datDate, Date.MinValue) > 0 Then
 
                         ''受理日時
-                        If staElections(intRowIndex).VoteState = VoteStateKind.AlreadyKeepVote Then
+                        If staElections(intRowIndex).VoteState = VoteStateKind.当日 Then
                             ' Only kept votes show the time of day, since their date comes from
                             ' the processing timestamp.
-                            aryData(3) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd HH:mm", EraNameTextKind.EraName)
+                            aryData(3) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd HH:mm", EraNameTextKind.NORMAL)
                         Else
-                            aryData(3) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.EraName)
+                            aryData(3) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.NORMAL)
                         End If
 
                     End If
@@ -230,27 +213,27 @@ Partial Public Class AcceptSearch
                     strCode = Nothing
 
                     Select Case staElections(intRowIndex).VoteState
-                        Case VoteStateKind.Void _
-                            , VoteStateKind.BeDelivered
+                        Case VoteStateKind.交付無効 _
+                            , VoteStateKind.交付
 
                             '不在交付場所
                             strCode = Me.GetString(aryVoteInfo(0)("不在交付場所T"))
 
-                        Case VoteStateKind.Shortage _
-                            , VoteStateKind.BeRejected
+                        Case VoteStateKind.受理 _
+                            , VoteStateKind.受理無効
 
                             '不在受理場所
                             strCode = Me.GetString(aryVoteInfo(0)("不在受理場所T"))
 
-                        Case VoteStateKind.AlreadyElecVote
+                        Case VoteStateKind.期日前
                             '投票受付場所
                             strCode = Me.GetString(aryVoteInfo(0)("投票受付場所T"))
 
-                        Case VoteStateKind.AlreadyKeepVote
+                        Case VoteStateKind.当日
                             '投票投票所
                             strCode = Me.GetString(aryVoteInfo(0)("投票投票所T"))
 
-                        Case VoteStateKind.AlreadyReturn
+                        Case VoteStateKind.返票
 
                             '返票投票所
                             If staElections(intRowIndex).AcceptKind.Equals("02") Then
@@ -266,7 +249,7 @@ Partial Public Class AcceptSearch
 
                         ' This case writes the place straight into column 4, even when empty, and
                         ' leaves strCode as Nothing so the check below does not replace it.
-                        Case VoteStateKind.AlreadyVoted
+                        Case VoteStateKind.拒否
 
                             '投票投票所
                             If staElections(intRowIndex).AcceptKind.Equals("02") Then
@@ -419,7 +402,7 @@ Partial Public Class AcceptSearch
 
                 Select Case Me.Mstバーコード項目(intIndex)
 
-                    Case BarcodeItemKind.BookNumber
+                    Case BarcodeItemKind.簿冊番号
                         ''簿冊番号
                         intData = Me.GetInteger(datVoter("簿冊番号"))
 
@@ -430,7 +413,7 @@ Partial Public Class AcceptSearch
 
                         End If
 
-                    Case BarcodeItemKind.PageNumber
+                    Case BarcodeItemKind.頁番号
                         ''頁番号
                         intData = Me.GetInteger(datVoter("頁番号"))
 
@@ -440,7 +423,7 @@ Partial Public Class AcceptSearch
 
                         End If
 
-                    Case BarcodeItemKind.LineNumber
+                    Case BarcodeItemKind.行番号
                         ''行番号
                         intData = Me.GetInteger(datVoter("行番号"))
 
@@ -450,7 +433,7 @@ Partial Public Class AcceptSearch
 
                         End If
 
-                    Case BarcodeItemKind.Gender
+                    Case BarcodeItemKind.性別コード
                         ''性別
                         intData = Me.GetInteger(datVoter("性別"))
 
@@ -460,7 +443,7 @@ Partial Public Class AcceptSearch
 
                         End If
 
-                    Case BarcodeItemKind.ExecuteDayID
+                    Case BarcodeItemKind.執行日ID
                         ''執行日ID
                         intData = Me.GetInteger(datVoter("執行日ID"))
                         If intData >= 0 Then
@@ -486,13 +469,13 @@ Partial Public Class AcceptSearch
                     ' other setting leaves an empty string with length 0.
                     Select Case AppGlobal.System.AcceptExecuteDay
 
-                        Case AcceptExecuteDayKind.Westerns
+                        Case AcceptExecuteDayKind.GG
                             strData = AppGlobal.Format.ToGG((datDate), "yyyyMMdd")
                             intCodeLength = 8
 
-                        Case AcceptExecuteDayKind.JapaneseEra
+                        Case AcceptExecuteDayKind.JP
                             ''和暦
-                            strData = AppGlobal.Format.ToJP((datDate), "gyyMMdd", EraNameTextKind.EraNameSingle)
+                            strData = AppGlobal.Format.ToJP((datDate), "gyyMMdd", EraNameTextKind.NUMBER)
                             intCodeLength = 7
 
                     End Select

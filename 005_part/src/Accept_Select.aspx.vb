@@ -74,6 +74,13 @@ Public Class AcceptSelectList
 #End Region
 
 #Region "コンストラクタ"
+    ''' <summary>
+    ''' ASP.NETがページを生成するときのコンストラクタ。
+    ''' 検索結果などの６つの値は、Page_Init1でSession("SearchResultData")から取得する。
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
     Public Sub New(ByRef datRows As DataRowCollection, ByRef mstConstituency As Constituency, ByRef mstSex() As CodeItemInteger, _
                    ByRef frmOwner As FormBasisContents, ByRef isFamilyCode As Boolean, ByRef isFamilyBarCode As Boolean)
     End Sub

@@ -9,80 +9,8 @@ Imports System.Web.UI.WebControls
 ''' <summary>
 ''' 有権者情報基順受付クラス
 ''' </summary>
-Partial Class BasisAccept
-    Inherits FormBasisAccept
+Partial Public Class Accept
     Implements System.Web.SessionState.IRequiresSessionState
-
-    '受付ボタンを点滅する関連処理=== Start 
-    Private mIsCloseMethod As Boolean = False
-    Private mIsStartAcceptBlink As Boolean = False
-
-    ''' <summary>
-    ''' While True, accept and receipt stay disabled whatever the processing state is.
-    ''' </summary>
-    Private mLockAcceptButton As Boolean = False
-    '受付ボタンを点滅する関連処理=== End
-
-    Protected WithEvents lblGender As System.Web.UI.WebControls.Label
-    Protected WithEvents lblHAddress As System.Web.UI.WebControls.Label
-    Protected WithEvents lblAddress1 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblAddress2 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblAttribute As System.Web.UI.WebControls.Label
-    Protected WithEvents btnFamily As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents lblTicketState As System.Web.UI.WebControls.Label
-    Protected WithEvents lblChangeState As System.Web.UI.WebControls.Label
-    Protected WithEvents grdElectionList As System.Web.UI.WebControls.GridView
-    Protected WithEvents grdVoteList As System.Web.UI.WebControls.GridView
-    Protected WithEvents pnlVoteList As System.Web.UI.WebControls.Panel
-    Protected WithEvents txtAcceptDay As System.Web.UI.WebControls.TextBox
-    Protected WithEvents rdoWay1 As System.Web.UI.WebControls.RadioButton
-    Protected WithEvents lblWay1 As System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents rdoWay2 As System.Web.UI.WebControls.RadioButton
-    Protected WithEvents lblWay2 As System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents rdoWay3 As System.Web.UI.WebControls.RadioButton
-    Protected WithEvents lblWay3 As System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents pnlWay As System.Web.UI.WebControls.Panel
-    Protected WithEvents imgAccept As System.Web.UI.WebControls.Image
-    Protected WithEvents btnAccept As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents pnlAccept As System.Web.UI.WebControls.Panel
-    Protected WithEvents btn1 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn2 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn3 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn4 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn5 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn6 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn7 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn8 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn9 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn10 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn11 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents btn12 As System.Web.UI.WebControls.LinkButton
-    Protected WithEvents udpnlVoteList As System.Web.UI.UpdatePanel
-
-    '受付操作用制御一覧表示用個数
-    Protected WithEvents lblBasisTime0 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisName0 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisState0 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisTime1 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisName1 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisState1 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisTime2 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisName2 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisState2 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisTime3 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisName3 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisState3 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisTime4 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisName4 As System.Web.UI.WebControls.Label
-    Protected WithEvents lblBasisState4 As System.Web.UI.WebControls.Label
-
-    Protected WithEvents tblJournal As System.Web.UI.WebControls.Table
-    Protected WithEvents divJournal As System.Web.UI.HtmlControls.HtmlGenericControl
-
-    Protected WithEvents pnlRight As System.Web.UI.UpdatePanel
-
-    Protected WithEvents form1 As System.Web.UI.HtmlControls.HtmlForm
-
 
     '===デフォルトコンストラクタ
     Public Sub New()
@@ -186,7 +114,7 @@ Partial Class BasisAccept
             If (mLockAcceptButton = True) Then
                 Return False
             Else
-                If (Me.FormState = FormAcceptStateKind.Accept) Then
+                If (Me.FormState = FormAcceptStateKind.DATA) Then
                     ' When the election column is hidden, no tick is needed. When it is shown, at
                     ' least one ticked row is required before the input controls are checked.
                     If (Not Me.isNeedElectionSelect OrElse Me.isElectionSelected = True) Then
@@ -248,7 +176,7 @@ Partial Class BasisAccept
         ' Memo navigation is allowed only in Accept state; other states ignore it silently.
         ' Redirect with False does not end the response, so the rest of the page lifecycle still
         ' runs.
-        If Me.State <> FormAcceptStateKind.Accept Then Exit Sub
+        If Me.State <> FormAcceptStateKind.DATA Then Exit Sub
 
         '申し送りのページに遷移
         Response.Redirect("AcceptMemo.aspx", False)
@@ -267,7 +195,7 @@ Partial Class BasisAccept
 
         ' Comparisons bind tighter than Or, so this is (Accept) Or (Search). The method reads
         ' FormState rather than enmState; State assigns FormState before calling here.
-        IsCanClick = FormState = FormAcceptStateKind.Accept Or FormState = FormAcceptStateKind.Search
+        IsCanClick = FormState = FormAcceptStateKind.DATA Or FormState = FormAcceptStateKind.NODATA
 
         '検索
         If (IsCanClick = True) Then
@@ -280,7 +208,7 @@ Partial Class BasisAccept
 
         SetBtnEnable(btnSearch, IsCanClick)
         '家族全員
-        IsCanClick = (FormState = FormAcceptStateKind.Accept)
+        IsCanClick = (FormState = FormAcceptStateKind.DATA)
 
         If (IsCanClick = True) Then
             Me.btnFamily.Attributes.Add("class", "btn nonic")
@@ -341,7 +269,7 @@ Partial Class BasisAccept
 
 
         '削除
-        IsCanClick = (FormState = FormAcceptStateKind.Accept)
+        IsCanClick = (FormState = FormAcceptStateKind.DATA)
 
         'ユーザーIDの制限確認
         If (VoterState IsNot Nothing AndAlso VoterState.UserIDRestrictAccept = True) Then
@@ -362,7 +290,7 @@ Partial Class BasisAccept
 
 
         '投票取り消し
-        IsCanClick = (FormState = FormAcceptStateKind.Accept)
+        IsCanClick = (FormState = FormAcceptStateKind.DATA)
 
         ' Unlike the other buttons, cancel-vote needs a VoterState: when it is Nothing this button
         ' stays disabled, while search, family, accept, receipt and delete treat a missing

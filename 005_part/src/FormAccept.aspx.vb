@@ -1,9 +1,8 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Partial Class Form_FormAccept
+Partial Public Class Accept
 
-    Inherits FormBasisAccept
 
     ''' <summary>
     ''' コントロールの初期化
@@ -11,7 +10,7 @@ Partial Class Form_FormAccept
     ''' <remarks></remarks>
     Private Sub clearControlNumber()
 
-        If AppGlobal.System.AcceptClearAttention AndAlso (Me.State = FormAcceptStateKind.Voter And Not Me.IsAccept) Then
+        If AppGlobal.System.AcceptClearAttention AndAlso (Me.State = FormAcceptStateKind.DATA And Not Me.IsAccept) Then
             ' The cookie works as a one-shot flag. The first click shows a confirmation. On OK the
             ' client sets ConfirmClearNum to true and runs btn4 again, so the second pass skips
             ' the dialog and goes on to clear the data.
@@ -21,7 +20,7 @@ Partial Class Form_FormAccept
                 Dim title As String = Me.ACCEPT_TEXT
                 ' btn4's text contains a "<br />" line break, so it is removed before the label
                 ' goes into the message.
-                AppGlobal.Msg.Show(Me, MessageID.ConfirmClearData1, title, Me.btn4.Text.Replace("<br />", String.Empty).Trim, False)
+                AppGlobal.Msg.Show(Me, MessageID.OTHERQUS画面消去確認F4, title, Me.btn4.Text.Replace("<br />", String.Empty).Trim, False)
                 Dim msgScript = AppGlobal.Msg.mMsgScript
                 ' This only takes effect when the message script contains the exact text
                 ' "function(r) {}". Otherwise nothing is replaced and cancel does not return focus
@@ -74,7 +73,7 @@ Partial Class Form_FormAccept
         'Focusを加える
         CType(Me.Session("SELECT_TEXTBOX"), TextBox).Focus()
 
-        Me.State = FormAcceptStateKind.Number
+        Me.State = FormAcceptStateKind.NODATA
 
         '既に読み込んだ有権者情報を破棄
         Me.Session.Remove("VoterData")
@@ -92,31 +91,31 @@ Partial Class Form_FormAccept
     Private Function getNumberItemListArray() As ArrayList
         Dim necessaryItems As New ArrayList
         If txtPollsCode.Visible Then
-            necessaryItems.Add(BarcodeItemKind.PollsCode)
+            necessaryItems.Add(BarcodeItemKind.投票区コード)
         End If
         If txtBookNum.Visible Then
-            necessaryItems.Add(BarcodeItemKind.BookNum)
+            necessaryItems.Add(BarcodeItemKind.簿冊番号)
         End If
         If txtPageNum.Visible Then
-            necessaryItems.Add(BarcodeItemKind.PageNum)
+            necessaryItems.Add(BarcodeItemKind.頁番号)
         End If
         If txtLineNum.Visible Then
-            necessaryItems.Add(BarcodeItemKind.LineNum)
+            necessaryItems.Add(BarcodeItemKind.行番号)
         End If
         If txtGenderCode.Visible Then
-            necessaryItems.Add(BarcodeItemKind.GenderCode)
+            necessaryItems.Add(BarcodeItemKind.性別コード)
         End If
         If txtExeDayID.Visible Then
-            necessaryItems.Add(BarcodeItemKind.ExeDayID)
+            necessaryItems.Add(BarcodeItemKind.執行日ID)
         End If
         ' In any execute-day mode other than Numbers or Prints, nothing is added even when the
         ' field is visible.
         If txtExecuteDay.Visible Then
             Select Case AppGlobal.System.AcceptExecuteDay
-                Case AcceptExecuteDayKind.Numbers
-                    necessaryItems.Add(BarcodeItemKind.ExecuteDay)
-                Case AcceptExecuteDayKind.Prints
-                    necessaryItems.Add(BarcodeItemKind.ExecuteDayLabel)
+                Case AcceptExecuteDayKind.GG
+                    necessaryItems.Add(BarcodeItemKind.執行日西暦)
+                Case AcceptExecuteDayKind.JP
+                    necessaryItems.Add(BarcodeItemKind.執行日和暦)
             End Select
         End If
 
@@ -199,7 +198,7 @@ Partial Class Form_FormAccept
                             If bolNotUsefulError Then
                                 '投票種類が違うとエラー
                                 If strMessageActionName.Length > 0 Then
-                                    AppGlobal.Msg.Show(Me, MessageID.OtherKindOfVote, strMessageActionName)
+                                    AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF不可選挙選択, strMessageActionName)
                                 End If
                                 bolSuccess = False
                             End If
@@ -258,13 +257,13 @@ Partial Class Form_FormAccept
         For iLoop = 0 To tblJournal.Rows.Count - 1
             ' Journal labels are found as lblBasisName plus the row index in the second cell.
             Dim nControl As Control = tblJournal.Rows(iLoop).Cells(1).FindControl("lblBasisName" & iLoop)
-            Me.SetFontForPersonal(nControl)
+            Me.SetFontForPersonal(nControl, Nothing, Nothing)
         Next
 
-        Me.SetFontForPersonal(lblChangeState)
+        Me.SetFontForPersonal(lblChangeState, Nothing, Nothing)
 
         Select Case AppGlobal.System.AcceptKanaText
-            Case AcceptKanaTextKind.Kana
+            Case AcceptKanaTextKind.HIRAGANA
                 ' Replace works in either direction, so running this again leaves the text
                 ' unchanged.
                 lblHNameKana.Text = lblHNameKana.Text.Replace("カナ", "かな")
@@ -542,16 +541,16 @@ Partial Class Form_FormAccept
     ''' <returns>True：発行可能　／False：発行不可</returns>
     ''' <remarks></remarks>
     Private Function checkCanReissueAccept() As Boolean
-        If Not Me.State = FormAcceptStateKind.Voter Then Return False
+        If Not Me.State = FormAcceptStateKind.DATA Then Return False
 
         Const N_STR_ERR As String = "入場券再発行日"
         Dim bolNomal As Boolean = True
 
         '有効期間の判断をする必要があるか？
         Select Case FORM_ACCEPT_KIND
-            Case AcceptKind.AcceptAdd, AcceptKind.ReissueAdd
+            Case AcceptKind.期日前, AcceptKind.期日前再発行
                 bolNomal = True
-            Case AcceptKind.AcceptQuick, AcceptKind.ReissueQuick
+            Case AcceptKind.当日, AcceptKind.当日再発行
                 bolNomal = False
             Case Else
                 '通常起こりえない
@@ -560,10 +559,10 @@ Partial Class Form_FormAccept
 
         Dim bolIsUse As Boolean = False
         Select Case FORM_ACCEPT_KIND
-            Case AcceptKind.AcceptAdd, AcceptKind.AcceptQuick
+            Case AcceptKind.期日前, AcceptKind.当日
                 '入場券発行
                 bolIsUse = True
-            Case AcceptKind.ReissueAdd, AcceptKind.ReissueQuick
+            Case AcceptKind.期日前再発行, AcceptKind.当日再発行
                 '入場券再発行
                 bolIsUse = False
             Case Else
@@ -616,9 +615,9 @@ Partial Class Form_FormAccept
             Return True
         Else
             If isCheckResult Then
-                AppGlobal.Msg.Show(Me, MessageID.DisabledInput, N_STR_ERR)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF再発行不可処理日, N_STR_ERR)
             Else
-                AppGlobal.Msg.Show(Me, MessageID.NoInput)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF再発行不可)
             End If
         End If
 
@@ -648,13 +647,13 @@ Partial Class Form_FormAccept
 
         ' An incomplete key shows an alert, returns to number entry and reports False.
         If Not nDefault Then
-            AppGlobal.Msg.Show(Me, MessageID.NotUsefulVoterInfomation)
+            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF再検索未設定)
             Dim msgScript = AppGlobal.Msg.SetAcceptAlertScript("", _
                                     AppGlobal.Msg.mMsgScript, "")
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SEARCHINF_1001", msgScript, True)
 
             '入力画面に移る
-            Me.State = FormAcceptStateKind.Number
+            Me.State = FormAcceptStateKind.NODATA
 
             Return nDefault
         Else
@@ -890,7 +889,7 @@ Partial Class Form_FormAccept
         If bolSuccess Then
 
             '現在の状態を変更
-            Me.State = FormAcceptStateKind.Voter
+            Me.State = FormAcceptStateKind.DATA
 
 
             'セッションに有権者登録
@@ -899,7 +898,7 @@ Partial Class Form_FormAccept
             ' VoterData is stored by position in this fixed order: state, election state, vote
             ' info, person number, list kind, execute day, Def立会人氏名, voter row, voter state,
             ' family code. Code that reads the list by index depends on this order.
-            list.Add(FormAcceptStateKind.Voter)
+            list.Add(FormAcceptStateKind.DATA)
             list.Add(Me.ElectionState)
             list.Add(Me.DataVoteInfo)
 

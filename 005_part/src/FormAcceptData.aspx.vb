@@ -1,47 +1,6 @@
 Imports System.Web.UI
 
-Partial Class VotingOwner_Input_FormAcceptData
-
-    Inherits FormBasisAccept
-
-    Public VoteReason As String
-    Public VoteWay As String
-    Protected IsHasEnabledElection As Boolean
-
-    Protected WithEvents lblPollsCode As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblBookNum As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblPageNum As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblLineNum As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblGenderCode As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblExeDayID As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblExecuteDay As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtPollsCode As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtBookNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtPageNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtLineNum As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtGenderCode As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtExeDayID As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtExecuteDay As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblHPollsName As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblPollsName As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblCountingName As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblHNameKana As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtNameKana As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblHNameKanji As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtNameKanji As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblNameKanji As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents tdNameKanji As Global.System.Web.UI.HtmlControls.HtmlTableCell
-    Protected WithEvents lblHBirthday As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtBirthday As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtHideDate As Global.System.Web.UI.WebControls.HiddenField
-    Protected WithEvents lblAge As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblHGender As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents txtGender As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lblGender As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblAddress1 As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents lblAddress2 As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents grdElectionList As Global.System.Web.UI.WebControls.GridView
-    Protected WithEvents pnlAccept As Global.System.Web.UI.WebControls.Panel
+Partial Public Class Accept
 
     ''' <summary>有権者名を表示します。</summary>
     Private Function showDataPerson( _
@@ -67,7 +26,7 @@ Partial Class VotingOwner_Input_FormAcceptData
             Select Case AppGlobal.System.AcceptKanaText
                 ' The stored kana name is converted to the width and script the system requires,
                 ' hiragana for wide and katakana for narrow, whatever form it was stored in.
-                Case AcceptKanaTextKind.Wide
+                Case AcceptKanaTextKind.HIRAGANA
                     '全角仮名で入力要求されている場合
                     txtNameKana.Text = StrConv(GetString(datVoter("カナ氏名")), VbStrConv.Wide + VbStrConv.Hiragana)
                 Case Else
@@ -128,11 +87,11 @@ Partial Class VotingOwner_Input_FormAcceptData
             '現住所１・２
             lblAddress1.Text = GetString(datVoter("現住所１"))
             lblAddress2.Text = GetString(datVoter("現住所２"))
-            ' The check day is filled only on status-change, absentee-acceptance or Form430
+            ' The check day is filled only on status-change, absentee-acceptance or 不在_返票
             ' screens, and only when the control exists and date checking is switched off.
             If Not Me.TxtAcceptCheckDay Is Nothing And AppGlobal.System.AcceptDateNoCheck _
                     AndAlso (FormIndexOperate.Is当日投票状態変更(Me.Index) Or FormIndexOperate.Is不在受理(Me.Index) _
-                    Or Me.Index = FormIndex.Form430) Then
+                    Or Me.Index = FormIndex.不在_返票) Then
                 Me.TxtAcceptCheckDay.Text = AppGlobal.Format.ToJP(GetDate(datVoter("執行日")))
             End If
         Catch ex As Exception
@@ -149,9 +108,6 @@ Partial Class VotingOwner_Input_FormAcceptData
     End Function
 
 #Region "受付ボタンの点滅処理"
-
-    Private mEnabledAcceptBlink As Boolean
-    Private mIsStartAcceptBlink As Boolean
 
     ''' <summary>
     ''' Blinking needs the setting, an enabled election, a pending acceptance and an enabled button.
@@ -264,7 +220,7 @@ Partial Class VotingOwner_Input_FormAcceptData
 
         Dim strResult As String = "選挙人の表示"
         ' State 02 means a voter is displayed, and only then are the voter's fields logged.
-        If Me.State = FormAcceptStateKind.FormAcceptState_02 Then
+        If Me.State = FormAcceptStateKind.DATA Then
             '選挙人を表示している場合
 
             '投票区名
@@ -405,19 +361,19 @@ Partial Class VotingOwner_Input_FormAcceptData
 #Region "更新"
     Private Function updateDeputy() As Boolean
         ' Updates are possible only while a voter is displayed.
-        If Me.State <> FormAcceptStateKind.FormAcceptState_02 Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             Return False
         Else
 
             If acceptNeedSelectElection() = False Then
-                Msg.Show(Me, MessageID.Mse2400)
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2400", Msg.mMsgScript, True)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理登録不可画面)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2400", AppGlobal.Msg.mMsgScript, True)
                 Return False
             End If
 
             If Me.DataVoteInfo.Rows.Count < 1 Then
-                Msg.Show(Me, MessageID.Mse2401)
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2401", Msg.mMsgScript, True)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票未実行)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2401", AppGlobal.Msg.mMsgScript, True)
                 Return False
             End If
 
@@ -444,8 +400,8 @@ Partial Class VotingOwner_Input_FormAcceptData
                         Dim assignedVoteInfo() As Global.System.Data.DataRow = Me.DataVoteInfo.Select(filter)
                         If assignedVoteInfo.Length < 1 Then
                             '選択されている選挙の投票情報がない場合、この選挙は処理されません。
-                            Msg.Show(Me, MessageID.Mse2402)
-                            ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402", Msg.mMsgScript, True)
+                            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
+                            ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402", AppGlobal.Msg.mMsgScript, True)
                             r = False
                         End If
 
@@ -459,8 +415,8 @@ Partial Class VotingOwner_Input_FormAcceptData
                             keepVoteWay = Me.GetString(assignedVoteInfo(0)("投票方法"))
                             If Not (keepVoteWay.Equals("3")) Then
                                 '投票方法が「3」でない投票情報は処理できません。
-                                Msg.Show(Me, MessageID.Mse2402)
-                                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402_V", Msg.mMsgScript, True)
+                                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
+                                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402_V", AppGlobal.Msg.mMsgScript, True)
                                 r = False
                             End If
                         End If
@@ -490,8 +446,8 @@ Partial Class VotingOwner_Input_FormAcceptData
             ' At least one checked election with a valid proxy record is required. An empty
             ' selection is reported with the same message as a bad one.
             If r AndAlso altCheckedElectionIndex.Count < 1 Then
-                Msg.Show(Me, MessageID.Mse2402)
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402", Msg.mMsgScript, True)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402", AppGlobal.Msg.mMsgScript, True)
                 r = False
             End If
 
@@ -507,7 +463,7 @@ Partial Class VotingOwner_Input_FormAcceptData
 
                 r = Me.AcceptGetDeputy(Me, "3", False)
                 ' The message script is registered whatever AcceptGetDeputy returned.
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPT_2204", Msg.mMsgScript, True)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPT_2204", AppGlobal.Msg.mMsgScript, True)
 
                 If Me.DeputyCode Is Nothing AndAlso _
                         Me.DeputyName(0) Is Nothing AndAlso Me.DeputyName(1) Is Nothing Then
@@ -573,7 +529,7 @@ Partial Class VotingOwner_Input_FormAcceptData
             If r Then
                 Dim jvaidcontrol As String = GetFocusControl()
 
-                Call Msg.Show(Me, MessageID.Msg2011)
+                Call AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF受付完了代理)
                 ' The message script's closing "});" is rewritten to add a callback that focuses
                 ' the returned control when the dialog result is true. If the script lacks that
                 ' exact text, nothing is replaced and no focus is set, but
@@ -599,12 +555,12 @@ Partial Class VotingOwner_Input_FormAcceptData
     Protected Overridable Function updateVote() As Boolean
         ' Updates are possible only while a voter is displayed. Without vote records, nothing is
         ' checked or written.
-        If Me.State <> FormAcceptStateKind.FormAcceptState_02 Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             Return False
         Else
 
             If Me.DataVoteInfo.Rows.Count < 1 Then
-                Msg.Show(Me, MessageID.Mse2250)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF選挙未選択)
 
                 Return False
             End If
@@ -628,7 +584,7 @@ Partial Class VotingOwner_Input_FormAcceptData
                         Dim assignedVoteInfo() As Global.System.Data.DataRow = Me.DataVoteInfo.Select(filter)
                         If assignedVoteInfo.Length < 1 Then
                             '選択されている選挙の投票情報がない場合、この選挙は処理されません。
-                            Msg.Show(Me, MessageID.Mse2601)
+                            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消投票未実行)
 
                             r = False
                         End If
@@ -655,7 +611,7 @@ Partial Class VotingOwner_Input_FormAcceptData
 
             If r AndAlso altCheckedElectionIndex.Count < 1 Then
 
-                Msg.Show(Me, MessageID.Mse2601)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消投票未実行)
 
                 r = False
             End If

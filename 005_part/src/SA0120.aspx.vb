@@ -7,45 +7,13 @@ Imports SolvebexModule
 ''' SA0120 当日投票受付画面クラス
 ''' </summary>
 ''' <remarks></remarks>
-Partial Public Class SA0120
-    Inherits FormBasisAccept
+Partial Public Class Accept
 
 #Region " クラス変数定義 "
-
-    ''名簿対照チェック条件判断
-    Private mCheckListBefore As Boolean
-
-    '投票受付条件判断
-    Private mAcceptVoteBefore As Boolean
-
-    '受付ロジック用定数
-    Private Const ACCEPT_TEXT As String = "受付"
-
-    Private mFormJournal As Journal = Nothing
-    Private mEnabledJournal As Boolean
-
-    Private mLstJournalData As ArrayList
-
-    Private mCurrentSearchCondSqlWhere As String
-    Private mCurrentSearchCondSqlOrder As String
-
-    '投票数計算(男)
-    Private mVoteCountM() As Integer
-    '投票数計算(女)
-    Private mVoteCountF() As Integer
-
-    Protected WithEvents txtNameKanji As TextBox
-    Protected WithEvents lblNameKanji As Label
-    Protected WithEvents txtAcceptDay As TextBox
-    Protected WithEvents btn5 As LinkButton
-    Protected WithEvents tblJournal As Table
 
 #End Region
 
 #Region " 定数定義 "
-
-    Protected Const C_REJECTINFO As String = "RejectInfo"
-    Protected Const C_REJECTVALUE As String = "RejectValue"
 
 #End Region
 
@@ -509,7 +477,7 @@ Partial Public Class SA0120
         End If
 
 
-        If blnTran AndAlso AppGlobal.System.VoteNumRate = VoteViewKind.State Then
+        If blnTran AndAlso AppGlobal.System.VoteNumRate = VoteViewKind.投票数 Then
             Dim VOTER_SEX As Integer = Me.GetInteger(DataVoter.Item("性別"))
             For IDX As Integer = 0 To Me.mVoteCountM.Length - 1
                 For intIndex As Integer = 0 To intIndexList.Count - 1

@@ -1,22 +1,10 @@
 Imports System.Web.SessionState
 
-Partial Public Class SEARCH_001
-    Inherits FormBasisAccept
+Partial Public Class Accept
     Implements IRequiresSessionState
 
 #Region "フィールド"
 
-    ''' <summary>転出者（選挙権が無い）</summary>
-    Private PERSONAL_CHANGE_CANNTVOTE As System.Drawing.Color
-
-    ''' <summary>転出者（選挙権が有る）</summary>
-    Private PERSONAL_CHANGE_CANVOTE As System.Drawing.Color
-
-    Protected WithEvents lblAttribute As System.Web.UI.WebControls.Label
-
-    Protected WithEvents lblTicketState As System.Web.UI.WebControls.Label
-
-    Protected WithEvents lblChangeState As System.Web.UI.WebControls.Label
 #End Region
 
 #Region "表示"
@@ -72,7 +60,7 @@ Partial Public Class SEARCH_001
                     ' Nothing as a Date is Date.MinValue, so this is true only for a date later
                     ' than that.
                     If DateValue > Nothing Then
-                        DateString = AppGlobal.Format.ToJP(DateValue, DateForm, EraNameTextKind.YearMarkAndMonthDayString)
+                        DateString = AppGlobal.Format.ToJP(DateValue, DateForm, EraNameTextKind.UPPER)
                     Else
                         DateString = spaceString
                     End If
@@ -82,7 +70,7 @@ Partial Public Class SEARCH_001
                 ''問い合わせ
                 DateValue = GetDate(datTicket.Rows(0).Item("問い合わせ日"))
                 If DateValue > Nothing Then
-                    DateString = AppGlobal.Format.ToJP(DateValue, DateForm, EraNameTextKind.YearMarkAndMonthDayString)
+                    DateString = AppGlobal.Format.ToJP(DateValue, DateForm, EraNameTextKind.UPPER)
                     listState.Add(String.Concat(DateString, " 問い合わせ"))
                 End If
 
@@ -90,7 +78,7 @@ Partial Public Class SEARCH_001
                 If GetString(datTicket.Rows(0).Item("入場券返送理由")).Length > 0 Then
                     DateValue = GetDate(datTicket.Rows(0).Item("入場券返送日"))
                     If DateValue > Nothing Then
-                        DateString = AppGlobal.Format.ToJP(DateValue, DateForm, EraNameTextKind.YearMarkAndMonthDayString)
+                        DateString = AppGlobal.Format.ToJP(DateValue, DateForm, EraNameTextKind.UPPER)
                     Else
                         DateString = spaceString
                     End If
@@ -156,7 +144,7 @@ Partial Public Class SEARCH_001
                 rsltColor = PERSONAL_CHANGE_CANVOTE
                 For i1 = 0 To datChanges.Rows.Count - 1
                     '異動年月日(元号)
-                    DateString = GetDateIntJP(datChanges.Rows(i1).Item("異動日"), DateForm, EraNameTextKind.YearMarkAndMonthDayString)
+                    DateString = GetDateIntJP(datChanges.Rows(i1).Item("異動日"), DateForm, EraNameTextKind.UPPER)
                     ' A missing date is replaced by asterisks the same length as the date format,
                     ' so the names stay lined up.
                     If DateString.Length < 1 Then
@@ -177,10 +165,10 @@ Partial Public Class SEARCH_001
                             Case 0
 
                                 Select Case ChangeCode.GetChangeKind00(datChanges.Rows(i1).Item("異動事由コード"))
-                                    Case ChangeCodeKind00.BeBack,
-                                            ChangeCodeKind00.BeBack_MoveIn,
-                                            ChangeCodeKind00.Descendant,
-                                            ChangeCodeKind00.Descendant_MoveIn
+                                    Case ChangeCodeKind00.死亡,
+                                            ChangeCodeKind00.国籍喪失,
+                                            ChangeCodeKind00.失踪宣告,
+                                            ChangeCodeKind00.職権消除
                                         rsltColor = PERSONAL_CHANGE_CANNTVOTE
                                     Case Else
 
@@ -189,29 +177,29 @@ Partial Public Class SEARCH_001
                             '修正
                             Case 1
 
-                                ' Main and Additions lists map their codes through different
+                                ' 通常 and 国民投票 lists map their codes through different
                                 ' tables. Rows from any other list kind never change the colour.
                                 Select Case GetListKind(datChanges.Rows(i1).Item("名簿区分"))
 
-                                    Case ElectionListKind.Main
+                                    Case ElectionListKind.通常
 
                                         Select Case ChangeCode.GetChangeKind01(datChanges.Rows(i1).Item("異動事由コード"))
-                                            Case ChangeCodeKind01.ReIssueMark,
-                                                    ChangeCodeKind01.Bounce,
-                                                    ChangeCodeKind01.ReIssueCorrection,
-                                                    ChangeCodeKind01.MakeInvalidation,
-                                                    ChangeCodeKind01.Chage
+                                            Case ChangeCodeKind01.十一条,
+                                                    ChangeCodeKind01.誤載,
+                                                    ChangeCodeKind01.新住所地,
+                                                    ChangeCodeKind01.四ヶ月抹消,
+                                                    ChangeCodeKind01.在外移転
                                                 rsltColor = PERSONAL_CHANGE_CANNTVOTE
                                             Case Else
 
                                         End Select
 
-                                    Case ElectionListKind.Additions
+                                    Case ElectionListKind.国民投票
 
                                         Select Case ChangeCode.GetChangeKind91(datChanges.Rows(i1).Item("異動事由コード"))
-                                            Case ChangeCodeKind91.MakeInvalidation,
-                                                    ChangeCodeKind91.ReIssueMark,
-                                                    ChangeCodeKind91.Bounce
+                                            Case ChangeCodeKind91.四条,
+                                                    ChangeCodeKind91.誤載,
+                                                    ChangeCodeKind91.他市登録
                                                 rsltColor = PERSONAL_CHANGE_CANNTVOTE
                                             Case Else
 

@@ -1,137 +1,21 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Partial Public Class 選挙人検索
-    Inherits FormBasisAccept
+Partial Public Class Accept
     Implements System.Web.SessionState.IRequiresSessionState
 
 #Region " 定数定義 "
-    ''' <summary>受付キーボード用</summary>
-    ''' <remarks></remarks>
-    Private Const ACCEPT_TEXT As String = "受付"
 #End Region
 
 #Region " フィールド定義 "
-    ''' <summary>初期フォーカス位置</summary>
-    Protected FOCUS_DEFAULT_BARCODE As Boolean
 
 #End Region
 
 #Region " バーコード読取用プロパティ・フィールド・定数 "
-    ''' <summary>バーコード読取用</summary>
-    ''' <remarks></remarks>
-    Private mTxtBarcode As TextBox
-
-    ''' <summary>クッキー文字列（受付情報）</summary>
-    ''' <remarks></remarks>
-    Protected Const C_ACCEPTINFO As String = "AcceptInfo"
 
 #End Region
 
 #Region " 宣言 "
-
-    ''' <summary>受付処理 投票区コード ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblPollsCode As Label
-
-    ''' <summary>受付処理 簿冊番号 ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblBookNum As Label
-
-    ''' <summary>受付処理 頁番号 ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblPageNum As Label
-
-    ''' <summary>受付処理 行番号 ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblLineNum As Label
-
-    ''' <summary>受付処理 性別 ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblGenderCode As Label
-
-    ''' <summary>受付処理 執行日ID ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblExeDayID As Label
-
-    ''' <summary>受付処理 執行日 ラベル</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblExecuteDay As Label
-
-    ''' <summary>受付処理 投票区コード テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtPollsCode As TextBox
-
-    ''' <summary>受付処理 簿冊番号 テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtBookNum As TextBox
-
-    ''' <summary>受付処理 頁番号 テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtPageNum As TextBox
-
-    ''' <summary>受付処理 行番号 テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtLineNum As TextBox
-
-    ''' <summary>受付処理 性別 テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtGenderCode As TextBox
-
-    ''' <summary>受付処理 執行日ID テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtExeDayID As TextBox
-
-    ''' <summary>受付処理 執行日 テキスト</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtExecuteDay As TextBox
-
-    ''' <summary>検索処理/氏名情報 入力欄 氏名（カナ）見出し</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblHNameKana As Label
-
-    ''' <summary>検索処理/氏名情報 入力欄 氏名（カナ）：テキストボックス</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtNameKana As TextBox
-
-    ''' <summary>検索処理/氏名情報 入力欄 氏名（漢字）見出し</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblHNameKanji As Label
-
-    ''' <summary>検索処理/氏名情報 入力欄 氏名（漢字）：テキストボックス</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtNameKanji As TextBox
-
-    ''' <summary>検索処理/氏名情報 入力欄 生年月日見出し</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblHBirthday As Label
-
-    ''' <summary>検索処理/氏名情報 入力欄 生年月日：テキストボックス</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtBirthday As TextBox
-
-    ''' <summary>検索処理/氏名情報 入力欄 性別見出し</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents lblHGender As Label
-
-    ''' <summary>検索処理/氏名情報 入力欄 性別：テキストボックス</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents txtGender As TextBox
-
-    ''' <summary>選挙人名簿　世帯選択</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents btnFamily As LinkButton
-
-    ''' <summary>選挙人検索結果 エリア：選挙人名簿エリア：データグリッド</summary>
-    Protected WithEvents grdElectionList As GridView
-
-    ''' <summary>受付</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents btnAccept As LinkButton
-
-    ''' <summary>選挙人検索結果 エリア：受付エリア</summary>
-    ''' <remarks></remarks>
-    Protected WithEvents pnlAccept As Panel
 
 #End Region
 
@@ -141,7 +25,7 @@ Partial Public Class 選挙人検索
     ''' </summary><remarks></remarks>
     Protected Sub DoCanecl(Optional ByRef wVoteM() As Integer = Nothing, Optional ByRef wVoteF() As Integer = Nothing)
         'モードチェック
-        If Me.State <> FormAcceptStateKind.Accept Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             Exit Sub
         End If
         Dim bolOK As Boolean
@@ -150,7 +34,7 @@ Partial Public Class 選挙人検索
         If bolOK = True Then
             ' Vote counters are adjusted only from the voter list view. Other views still refresh
             ' after a successful cancel.
-            If Me.Index = WIDX_VOTERXLS.VoterList Then
+            If Me.Index = FormIndex.当日_投票 Then
 
                 Dim kbn As Integer = GetInteger(DataVoter("性別"))
                 Dim wListVote As New ArrayList
@@ -167,16 +51,16 @@ Partial Public Class 選挙人検索
 
                 ' Counters are matched to grid rows by index, so wVoteM and wVoteF must line up
                 ' with the grid rows. A count already at zero stays at zero. A 性別 value other than
-                ' Male or Female changes neither array.
+                ' 1 (男) or 2 (女) changes neither array.
                 For j As Integer = 0 To wVoteM.Length - 1
                     For i As Integer = 0 To wListVote.Count - 1
                         If j = GetInteger(wListVote(i)) Then
                             Select Case kbn
-                                Case FormAcceptKbnKind.Male
+                                Case 1
                                     If wVoteM(j) > 0 Then
                                         wVoteM(j) -= 1
                                     End If
-                                Case FormAcceptKbnKind.Female
+                                Case 2
                                     If wVoteF(j) > 0 Then
                                         wVoteF(j) -= 1
                                     End If
@@ -210,7 +94,7 @@ Partial Public Class 選挙人検索
     Protected Sub SetDefaultSearchFocus()
         Dim txtSetFocus As TextBox = Nothing
         '世帯カードから来た
-        If AppGlobal.System.UseFamilyBarcode And (Me.Index = WIDX_VOTERXLS.FamilyList) Then
+        If AppGlobal.System.UseFamilyBarcode And (Me.Index = FormIndex.返戻_世帯) Then
             'フォーカスをセットしない
         Else
             'バーコード読み取り？
@@ -221,7 +105,7 @@ Partial Public Class 選挙人検索
 
                 ' Other AcceptClear settings leave no field focused.
                 Select Case AppGlobal.System.AcceptClear
-                    Case AcceptClearKind.Accept, AcceptClearKind.AcceptSearch
+                    Case AcceptClearKind.KANA, AcceptClearKind.BIRTHDAY
                         txtSetFocus = txtNameKana
                 End Select
 
@@ -351,7 +235,7 @@ Partial Public Class 選挙人検索
     ''' <remarks></remarks>
     Protected Function DoAccept(ByRef bolAccept As Boolean) As Boolean
         'モードチェック
-        If Me.State <> FormAcceptStateKind.Accept Then Return False
+        If Me.State <> FormAcceptStateKind.DATA Then Return False
         ' The grid's status text and colours are rebuilt for the check day before the selection is
         ' validated.
         If TxtAcceptCheckDay IsNot Nothing Then Me.SetElectionEnabled(TxtAcceptCheckDay)
@@ -373,7 +257,7 @@ Partial Public Class 選挙人検索
                        Me.Request.Cookies(C_ACCEPTINFO).Value.Equals("false") = True Then
 
                         '受付のメッセージ確認
-                        AppGlobal.Msg.Show(Me, MessageID.MsgBox2050, ACCEPT_TEXT)     '受付確認メッセージを表示しますがよろしいですか？
+                        AppGlobal.Msg.Show(Me, MessageID.ACCEPTQUS受付実施, ACCEPT_TEXT)     '受付確認メッセージを表示しますがよろしいですか？
 
                         '処理確認
                         strscript = AppGlobal.Msg.mMsgScript
@@ -459,7 +343,7 @@ Partial Public Class 選挙人検索
                 If ElectionState(i).ShowEnabledState = False Then
                     Dim strscript As String
                     '受付時　選挙名を選択してください。
-                    AppGlobal.Msg.Show(Me, MessageID.MsgBox2251, ACCEPT_TEXT)
+                    AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF不可選挙選択, ACCEPT_TEXT)
 
                     strscript = AppGlobal.Msg.mMsgScript
                     ' Every "});" in the message script gets a close callback that focuses the
@@ -519,7 +403,7 @@ Partial Public Class 選挙人検索
         Dim bolBarcodeKbn As Boolean = False
 
         '受付バーコード
-        If (intSearchKind And FormVoterSearchKindKind.Barcode) = FormVoterSearchKindKind.Barcode Then
+        If (intSearchKind And SearchKind.バーコード) = SearchKind.バーコード Then
 
             ' A successful barcode search skips every other check. If it fails, the remaining
             ' input is searched as usual.
@@ -538,34 +422,34 @@ Partial Public Class 選挙人検索
             bolResult = actionSearch_CheckOtherInput(intSearchKind)
 
             '番号検索（バーコード、世帯バーコード）
-            If bolResult And (intSearchKind And FormVoterSearchKindKind.Number) = FormVoterSearchKindKind.Number Then
+            If bolResult And (intSearchKind And SearchKind.名簿番号) = SearchKind.名簿番号 Then
                 bolResult = actionSearch_CheckNumberSearch(strWhere, strOrder)
             End If
 
             'かな検索（世帯バーコード除く）
-            If bolResult And (intSearchKind And FormVoterSearchKindKind.Kana) = FormVoterSearchKindKind.Kana Then
+            If bolResult And (intSearchKind And SearchKind.カナ氏名) = SearchKind.カナ氏名 Then
                 bolResult = actionSearch_CheckKanaSearch(strWhere, strOrder)
             End If
 
             '世帯選択
-            If bolResult And (intSearchKind And FormVoterSearchKindKind.OnFamily) = FormVoterSearchKindKind.OnFamily Then
+            If bolResult And (intSearchKind And SearchKind.世帯コード) = SearchKind.世帯コード Then
                 bolResult = actionSearch_CheckFamilySearch(strWhere, strOrder)
             End If
 
             '属性チェックがある場合
-            If bolResult And ((intSearchKind And FormVoterSearchKindKind.Property) = FormVoterSearchKindKind.Property Or bolCheckedAttr) Then
+            If bolResult And ((intSearchKind And SearchKind.選挙人属性) = SearchKind.選挙人属性 Or bolCheckedAttr) Then
                 bolResult = actionSearch_CheckAttributeSearch(strWhere, strOrder)
             End If
 
             '世帯選択
-            If bolResult And (intSearchKind And FormVoterSearchKindKind.FamilyBarcode) = FormVoterSearchKindKind.FamilyBarcode Then
+            If bolResult And (intSearchKind And SearchKind.世帯バーコード) = SearchKind.世帯バーコード Then
                 bolResult = actionSearch_CheckFamilyBarcodeSearch(strWhere, strOrder)
             End If
         End If
 
         'デシジョンテーブル（検索データチェック）
         If bolResult And strWhere.Length < 1 Then
-            AppGlobal.Msg.Show(Me, MessageID.MsgBox1000)
+            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF条件未設定)
             Dim scripta As String = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
             System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1000", scripta, True)
 
@@ -576,21 +460,21 @@ Partial Public Class 選挙人検索
         If bolResult = False Then
             ' In accept mode the state is kept, so the current voter stays on screen after a
             ' failed search.
-            If (Me.State <> FormAcceptStateKind.Accept) Then
-                Me.State = FormAcceptStateKind.Search
+            If (Me.State <> FormAcceptStateKind.DATA) Then
+                Me.State = FormAcceptStateKind.NODATA
             End If
             Return bolResult
         End If
 
         ' The flags compare the whole kind value. A combined kind therefore counts as none of
-        ' OnFamily, Barcode or FamilyBarcode, and only a pure Property search passes False. The
+        ' 世帯コード, バーコード or 世帯バーコード, and only a pure 選挙人属性 search passes False. The
         ' searchVoter result does not change the return value.
         If Me.searchVoter(strWhere, strOrder, True, True, _
-                                        intSearchKind <> FormVoterSearchKindKind.Property, _
+                                        intSearchKind <> SearchKind.選挙人属性, _
                                         intElectionID, _
-                                        intSearchKind = FormVoterSearchKindKind.OnFamily, _
-                                        intSearchKind = FormVoterSearchKindKind.Barcode, _
-                                        intSearchKind = FormVoterSearchKindKind.FamilyBarcode) Then
+                                        intSearchKind = SearchKind.世帯コード, _
+                                        intSearchKind = SearchKind.バーコード, _
+                                        intSearchKind = SearchKind.世帯バーコード) Then
         End If
 
         Return bolResult
@@ -610,7 +494,7 @@ Partial Public Class 選挙人検索
 
         'パラメータのチェック
         If SEARCH_選挙人属性1.Length < 1 Then
-            AppGlobal.Msg.Show(Me, MessageID.MsgBox1003)
+            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF検索不可画面属性)
             AppGlobal.Msg.mMsgScript = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
             System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1003", AppGlobal.Msg.mMsgScript, True)
             Return False
@@ -652,14 +536,14 @@ Partial Public Class 選挙人検索
 
         'パラメータのチェック
         If (mTxtBarcode Is Nothing) Then
-            AppGlobal.Msg.Show(Me, MessageID.MsgBox1004)
+            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF検索不可画面バーコード)
             AppGlobal.Msg.mMsgScript = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
             System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1004", AppGlobal.Msg.mMsgScript, True)
             Return False
         End If
 
-        ' The second argument is True only when this form's accept kind is Barcode.
-        Return Me.CheckBarcodeSearch(mTxtBarcode, FORM_ACCEPT_KIND = FormBasisAcceptBase.AcceptKind.Barcode, strSqlWhere, strSqlOrder, intElectionID)
+        ' The second argument is True only when this form's accept kind is 期日前.
+        Return Me.CheckBarcodeSearch(mTxtBarcode, FORM_ACCEPT_KIND = FormBasisAcceptBase.AcceptKind.期日前, strSqlWhere, strSqlOrder, intElectionID)
 
     End Function
 
@@ -676,12 +560,12 @@ Partial Public Class 選挙人検索
         If VoterFamilyCode = Long.MinValue Then
             ' Long.MinValue means no household has been chosen. The message differs between accept
             ' mode and search mode.
-            If Me.State = FormAcceptStateKind.Accept Then
-                AppGlobal.Msg.Show(Me, MessageID.MsgBox1005)
+            If Me.State = FormAcceptStateKind.DATA Then
+                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF世帯検索不能)
                 Dim script As String = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
                 System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1005", script, True)
             Else
-                AppGlobal.Msg.Show(Me, MessageID.MsgBox1006)
+                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF世帯検索対象未表示)
                 Dim script As String = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
                 System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1006", script, True)
             End If
@@ -715,11 +599,11 @@ Partial Public Class 選挙人検索
         If VoterFamilyBarCode = String.Empty Then
             ' In Visual Basic, comparing with String.Empty also matches Nothing, so an unset
             ' household barcode is refused here too.
-            If Me.State = FormAcceptStateKind.Accept Then
-                AppGlobal.Msg.Show(Me, MessageID.MsgBox1005)
+            If Me.State = FormAcceptStateKind.DATA Then
+                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF世帯検索不能)
                 System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1005", AppGlobal.Msg.mMsgScript, True)
             Else
-                AppGlobal.Msg.Show(Me, MessageID.MsgBox1006)
+                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF世帯検索対象未表示)
                 System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1006", AppGlobal.Msg.mMsgScript, True)
             End If
             Return False
@@ -775,13 +659,13 @@ Partial Public Class 選挙人検索
         Dim inti As Integer
         ' Number fields must be filled from the first one on. An empty field is an error only when
         ' the field right after it has text. For example: polls code filled, book empty, page
-        ' empty, line filled gives MsgBox1008 at the page field (index 2), not at the book field.
+        ' empty, line filled gives SEARCHINF名簿番号入力抜け at the page field (index 2), not at the book field.
         For inti = 0 To arrNumber.Count - 1
             Dim strText As String = CType(arrNumber(inti), TextBox).Text.Trim()
             If strText.Length > 0 Then
                 If Not GetNumberSearchSql(CType(arrNumKind(inti), BarcodeItemKind), strText, strWhereBackup) Then
                     intErrorIndex = inti
-                    intMessageID = MessageID.MsgBox1007     '入力エラーです。
+                    intMessageID = MessageID.SEARCHINF名簿番号入力不正     '入力エラーです。
                     System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1007", AppGlobal.Msg.mMsgScript, True)
                     Exit For
                 End If
@@ -789,7 +673,7 @@ Partial Public Class 選挙人検索
                 'テキストなしでそれよりあとにあればエラー
                 If inti < arrNumber.Count - 1 AndAlso CType(arrNumber(inti + 1), TextBox).Text.Trim.Length > 0 Then
                     intErrorIndex = inti
-                    intMessageID = MessageID.MsgBox1008     '入力エラーです。
+                    intMessageID = MessageID.SEARCHINF名簿番号入力抜け     '入力エラーです。
                     System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1008", AppGlobal.Msg.mMsgScript, True)
                     Exit For
                 End If
@@ -827,7 +711,7 @@ Partial Public Class 選挙人検索
     Private Function actionSearch_CheckOtherInput(ByVal intSearchKind As Integer) As Boolean
 
         ' Household searches ignore the other input fields.
-        If intSearchKind = FormVoterSearchKindKind.OnFamily Or intSearchKind = FormVoterSearchKindKind.FamilyBarcode Then
+        If intSearchKind = SearchKind.世帯コード Or intSearchKind = SearchKind.世帯バーコード Then
             Return True
         End If
 
@@ -835,7 +719,7 @@ Partial Public Class 選挙人検索
         Dim txtControl As TextBox = Nothing
 
         'かな検索以外の可能性がある項目
-        If (intSearchKind And FormVoterSearchKindKind.Number) <> FormVoterSearchKindKind.Number Then
+        If (intSearchKind And SearchKind.名簿番号) <> SearchKind.名簿番号 Then
             ' Number fields count as stray input only when the kind does not include Number. Only
             ' the first filled field, in this order, is reported. An empty label falls back to the
             ' fixed name.
@@ -870,7 +754,7 @@ Partial Public Class 選挙人検索
             End If
         End If
 
-        If (intSearchKind And FormVoterSearchKindKind.Kana) <> FormVoterSearchKindKind.Kana Then
+        If (intSearchKind And SearchKind.カナ氏名) <> SearchKind.カナ氏名 Then
             '未入力のもの　修正　vs　追加作業中に発見
             'かな検索
             If lblName Is Nothing Then
@@ -898,7 +782,7 @@ Partial Public Class 選挙人検索
         If Not lblName Is Nothing Then
 
             ' The message names the field, and its script moves focus to that field.
-            AppGlobal.Msg.Show(Me, MessageID.MsgBox1009, lblName)
+            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF入力不可項目入力済み, lblName)
             Dim scrt As String = String.Empty
 
             scrt = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, _

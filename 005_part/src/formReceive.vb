@@ -1,23 +1,13 @@
 Imports System.Web.HttpContext
 Imports System.Web.UI.WebControls
 
-Partial Public Class formReceive
-    Inherits FormBasisAccept
+Partial Public Class Accept
 
 #Region "定数"
-    Private Const ACCEPT_TEXT As String = "受付"
 #End Region
 
 #Region "変数"
-    Private HEADER_TEXT_POLLS_NAME As String
-    Private HEADER_TEXT_POLLING_PLACE_NAME As String
-    Protected SHOW_POLLING_PLACE As Boolean
 #End Region
-
-    Private mLockAcceptButton As Boolean
-
-    Protected WithEvents lblHPollsName As Label
-    Protected WithEvents lblPollsName As Label
 
     ''' <summary>
     ''' Checks run in a fixed order: accept restriction, then user ID restriction, then voted state
@@ -47,19 +37,19 @@ Partial Public Class formReceive
                 ' The kind chooses the name list: ward names, counting names, or acceptable names
                 ' joined with "・". Any other kind shows nothing but still locks.
                 Select Case staVoter.RestrictAccept
-                    Case FormBasisAcceptBase.PeriodKind.当日開票以外
+                    Case FormBasisAcceptBase.PeriodKind.受付可能端末行政区外
                         Dim strPollsNames As String = MstConstituency.GetWardNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.NYUSIOTINAI_KAIHYOU, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
                         ' strMsg is passed back in each time, so alerts from earlier steps are
                         ' kept in the result.
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
-                    Case FormBasisAcceptBase.PeriodKind.当日開票
+                    Case FormBasisAcceptBase.PeriodKind.受付可能端末開票区外
                         Dim strPollsNames As String = MstConstituency.GetCountingNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.NYUSIOTINAI_KAIHYOU, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
-                    Case FormBasisAcceptBase.PeriodKind.選挙時
+                    Case FormBasisAcceptBase.PeriodKind.受付可能開票区外
                         Dim strPollsNames() As String = MstConstituency.GetCanAcceptNames(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.TOROKUSENJUUSEN, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), strトレイ未定義, String.Join("・", strPollsNames))
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付場所受付不可開票区, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), strトレイ未定義, String.Join("・", strPollsNames))
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                 End Select
             End If
@@ -73,7 +63,7 @@ Partial Public Class formReceive
             ' If the area lookup returns False, nothing is shown and the button stays unlocked.
             If objConstituencyUser.GetVoterArea(VoterState.CodePolls, AppGlobal.DB, strVoterArea) Then
 
-                AppGlobal.Msg.Show(Me, MessageID.USERID_VOTER_RESTRICT, strトレイ未定義, strVoterArea)
+                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可エリア, strトレイ未定義, strVoterArea)
                 strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
 
                 mLockAcceptButton = True
@@ -89,7 +79,7 @@ Partial Public Class formReceive
             If Not String.IsNullOrEmpty(strMessage) Then
 
                 If isShowMessage Then
-                    AppGlobal.Msg.Show(Me, strMessage, MessageID.ERR_10)
+                    AppGlobal.Msg.Show(Me, strMessage, MessageID.PERSONINF受付済)
                     strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                 End If
 
@@ -102,13 +92,13 @@ Partial Public Class formReceive
             ' and each locks the button and returns.
             If Not staVoter.IsVoterEnabled Then
 
-                If staVoter.HasKind(FormBasisAcceptBase.PeriodKind.当日開票以外) Then
+                If staVoter.HasKind(FormBasisAcceptBase.PeriodKind.受付可能端末行政区外) Then
 
                     '当日開票※以外
 
                     If isShowMessage Then
                         Dim strPollsNames As String = MstConstituency.GetWardNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.NYUSIOTINAI_KAIHYOU, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -116,12 +106,12 @@ Partial Public Class formReceive
                     AppGlobal.Msg.mMsgScript = strMsg
                     Return
 
-                ElseIf staVoter.HasKind(FormBasisAcceptBase.PeriodKind.当日開票) Then
+                ElseIf staVoter.HasKind(FormBasisAcceptBase.PeriodKind.受付可能端末開票区外) Then
 
                     '当日開票
                     If isShowMessage Then
                         Dim strPollsNames As String = MstConstituency.GetCountingNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.NYUSIOTINAI_KAIHYOU, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -129,12 +119,12 @@ Partial Public Class formReceive
                     AppGlobal.Msg.mMsgScript = strMsg
                     Return
 
-                ElseIf staVoter.HasKind(FormBasisAcceptBase.PeriodKind.選挙時) Then
+                ElseIf staVoter.HasKind(FormBasisAcceptBase.PeriodKind.受付可能開票区外) Then
 
                     If isShowMessage Then
                         '選挙時
                         Dim strPollsNames() As String = MstConstituency.GetCanAcceptNames(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.TOROKUSENJUUSEN, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), strトレイ未定義, String.Join("・", strPollsNames))
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付場所受付不可開票区, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), strトレイ未定義, String.Join("・", strPollsNames))
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -213,7 +203,7 @@ Partial Public Class formReceive
                    FormIndexOperate.Is不在交付(Me.Index) Then
 
                     If isShowMessage Then
-                        AppGlobal.Msg.Show(Me, MessageID.ER_051)    '2016/02/17 21:13:36 Add
+                        AppGlobal.Msg.Show(Me, MessageID.PERSONINF書類呈示船員南極)    '2016/02/17 21:13:36 Add
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -268,11 +258,11 @@ Partial Public Class formReceive
                 End If
                 If isShowMetingForMoved = True AndAlso isVoterEnabled = False Then
                     Select Case INVALID_DATE_KIND
-                        Case FormBasisAcceptBase.PeriodKind.前回選挙時
+                        Case FormBasisAcceptBase.PeriodKind.県内転出
                             strええっとなんでしたっけ = strええっとなんでしたっけ & "↓　" & staElections(electionIndex).Election.OfficialName
-                        Case FormBasisAcceptBase.PeriodKind.失踪宣告日以降選挙時
+                        Case FormBasisAcceptBase.PeriodKind.国外転出
                             strええっとなんでしたっけ = strええっとなんでしたっけ & "↓　" & staElections(electionIndex).Election.OfficialName
-                        Case FormBasisAcceptBase.PeriodKind.転出日以降選挙時
+                        Case FormBasisAcceptBase.PeriodKind.県外転出
                             strええっとなんでしたっけ = strええっとなんでしたっけ & "↓　" & staElections(electionIndex).Election.OfficialName
                     End Select
                 End If
@@ -280,24 +270,24 @@ Partial Public Class formReceive
             '2015/08/31 能動宣告日警告追加
             If isShowMetingForMoved = True AndAlso Not String.IsNullOrEmpty(strええっとなんでしたっけ) Then
                 If isShowMessage Then
-                    AppGlobal.Msg.Show(Me, "↓" & strええっとなんでしたっけ, MessageID.ERR_15)
+                    AppGlobal.Msg.Show(Me, "↓" & strええっとなんでしたっけ, MessageID.PERSONINF新住所地未登録)
                 End If
             End If
             '2015/08/31 能動宣告日警告追加
 
             '2015/09/04 ins Start
-            If staVoter.HasRestor Then
+            If staVoter.Restore <> Integer.MinValue Then
                 ' At most one restoration message is shown, for the first election whose date is
-                ' not enabled. ActiveRestorIndex values other than 0 or 1 show nothing but still
-                ' end the loop.
+                ' not enabled. The restore date sits in period row INDEX_ADD (1); the loop ends
+                ' there either way.
                 For electionIndex = 0 To staElections.Length - 1 Step +1
                     If staElections(electionIndex).IsDateEnabled(intVoteDay) = False Then
                         If isShowMessage Then
-                            Select Case staVoter.ActiveRestorIndex
+                            Select Case InfoVoterState.INDEX_ADD
                                 Case 0
-                                    AppGlobal.Msg.Show(Me, MessageID.ERR_12, GetDateIntJP(staVoter.ActiveRestor))
+                                    AppGlobal.Msg.Show(Me, MessageID.PERSONINF再転入回復日あり, GetDateIntJP(staVoter.Restore))
                                 Case 1
-                                    AppGlobal.Msg.Show(Me, MessageID.ERR_13, GetDateIntJP(staVoter.ActiveRestor))
+                                    AppGlobal.Msg.Show(Me, MessageID.PERSONINF再転入回復日あり, GetDateIntJP(staVoter.Restore))
                             End Select
                         End If
                         Exit For
@@ -311,30 +301,30 @@ Partial Public Class formReceive
 
                     ' Unlike the other exits, this Exit Sub returns without assigning strMsg to
                     ' mMsgScript.
-                    If staVoter.HasKind(FormBasisAcceptBase.PeriodKind.再登録日以降) AndAlso
-                       intVoteDay < staVoter.RegistrationDate Then
-                        AppGlobal.Msg.Show(Me, MessageID.ERR_14, GetDateIntJP(staVoter.RegistrationDate))
+                    If staVoter.HasKind(FormBasisAcceptBase.PeriodKind.再転入回復日指定) AndAlso
+                       intVoteDay < staVoter.Restore Then
+                        AppGlobal.Msg.Show(Me, MessageID.PERSONINF再転入回復日あり, GetDateIntJP(staVoter.Restore))
                         Exit Sub
                     End If
                 End If
             End If
 
             ' This is reset on every search so a flag from an earlier voter is not kept. It is set
-            ' and stored in Session only for a moved voter with a Shugisangiin election.
+            ' and stored in Session only for a moved voter with a 県政 election.
             NeedContinuing = False
             If Me.acceptNeedSelectElection() Then
-                If staVoter.HasMoved(ChangeCodeKind00.住所移転者) Then
-                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.住所移転者)
+                If staVoter.HasMoved(ChangeCodeKind00.県内転出) Then
+                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.県内転出)
                     ' A move before today triggers this even when the entered vote day is earlier
                     ' than the move.
                     If intMoveDay < intVoteDay Or intMoveDay < intCurrent Then
                         For electionIndex = 0 To staElections.Length - 1 Step +1
-                            If staElections(electionIndex).Election.WorkKindCode = ElectionWorkKind.Shugisangiin Then
+                            If staElections(electionIndex).Election.WorkKindCode = ElectionWorkKind.県政 Then
                                 NeedContinuing = MESSAGE_ENABLED_書類呈示引続居住証明
                                 Session("NEED_COUNTING") = NeedContinuing
 
                                 If isShowMessage Then
-                                    AppGlobal.Msg.Show(Me, MessageID.AcceptNeedContinuing)
+                                    AppGlobal.Msg.Show(Me, MessageID.PERSONINF書類呈示引続居住証明)
                                     strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
 
                                 End If
@@ -348,10 +338,10 @@ Partial Public Class formReceive
 
             ' isOutOfDateMove starts True and is shared by the three move blocks. Once a block
             ' sets it False, later blocks cannot raise the abnormal-move alert.
-            If Me.acceptNeedSelectElection And Not staVoter.HasRestorDirect Then
+            If Me.acceptNeedSelectElection And staVoter.Restore = Integer.MinValue Then
                 Dim isOutOfDateMove As Boolean = True
-                If staVoter.HasMoved(ChangeCodeKind00.住所移転者) Then
-                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.住所移転者)
+                If staVoter.HasMoved(ChangeCodeKind00.県内転出) Then
+                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.県内転出)
                     If intMoveDay < intVoteDay Then
                         For tempIndex = 0 To staElections.Length - 1 Step +1
                             Dim tempEnabled As Boolean = False
@@ -359,10 +349,10 @@ Partial Public Class formReceive
                             ' tempEnabled goes in as the third argument, then is overwritten by
                             ' the return value.
                             tempEnabled = staVoter.IsDateEnabled(staElections(tempIndex).Election.WorkKindCode, intVoteDay, tempEnabled, INVALID_DATA_KIND, Me.Index)
-                            ' An address move is accepted if Shugisangiin or Shugigain is enabled.
-                            ' The two moves below accept only Shugigain.
-                            If tempEnabled AndAlso (staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.Shugisangiin Or
-                               staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.Shugigain) Then
+                            ' An address move is accepted if 県政 or 国政 is enabled.
+                            ' The two moves below accept only 国政.
+                            If tempEnabled AndAlso (staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.県政 Or
+                               staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.国政) Then
                                 isOutOfDateMove = False
                                 Exit For
                             End If
@@ -376,7 +366,7 @@ Partial Public Class formReceive
                     ' loop.
                     If isOutOfDateMove And isAllElectionEnabled Then
                         If isShowMessage Then
-                            AppGlobal.Msg.Show(Me, MessageID.AcceptAbnormalMoved)
+                            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付可能選挙なし)
                             strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                         End If
                         AppGlobal.Msg.mMsgScript = strMsg
@@ -384,14 +374,14 @@ Partial Public Class formReceive
                     End If
                 End If
 
-                If staVoter.HasMoved(ChangeCodeKind00.区内移転者) Then
-                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.区内移転者)
+                If staVoter.HasMoved(ChangeCodeKind00.国外転出) Then
+                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.国外転出)
                     If intMoveDay < intVoteDay Then
                         For tempIndex = 0 To staElections.Length - 1 Step +1
                             Dim tempEnabled As Boolean = False
                             Dim INVALID_DATA_KIND As New FormBasisAcceptBase.PeriodKind
                             tempEnabled = staVoter.IsDateEnabled(staElections(tempIndex).Election.WorkKindCode, intVoteDay, tempEnabled, INVALID_DATA_KIND, Me.Index)
-                            If tempEnabled AndAlso staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.Shugigain Then
+                            If tempEnabled AndAlso staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.国政 Then
                                 isOutOfDateMove = False
                                 Exit For
                             End If
@@ -403,7 +393,7 @@ Partial Public Class formReceive
 
                     If isOutOfDateMove And isAllElectionEnabled Then
                         If isShowMessage Then
-                            AppGlobal.Msg.Show(Me, MessageID.AcceptAbnormalMoved)
+                            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付可能選挙なし)
                             strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                         End If
                         AppGlobal.Msg.mMsgScript = strMsg
@@ -411,14 +401,14 @@ Partial Public Class formReceive
                     End If
                 End If
 
-                If staVoter.HasMoved(ChangeCodeKind00.都道府県内移転者) Then
-                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.都道府県内移転者)
+                If staVoter.HasMoved(ChangeCodeKind00.県外転出) Then
+                    Dim intMoveDay As Integer = staVoter.GetMoveDate(ChangeCodeKind00.県外転出)
                     If intMoveDay < intVoteDay Then
                         For tempIndex = 0 To staElections.Length - 1 Step +1
                             Dim tempEnabled As Boolean = False
                             Dim INVALID_DATA_KIND As New FormBasisAcceptBase.PeriodKind
                             tempEnabled = staVoter.IsDateEnabled(staElections(tempIndex).Election.WorkKindCode, intVoteDay, tempEnabled, INVALID_DATA_KIND, Me.Index)
-                            If tempEnabled AndAlso staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.Shugigain Then
+                            If tempEnabled AndAlso staElections(tempIndex).Election.WorkKindCode = ElectionWorkKind.国政 Then
                                 isOutOfDateMove = False
                                 Exit For
                             End If
@@ -430,7 +420,7 @@ Partial Public Class formReceive
 
                     If isOutOfDateMove And isAllElectionEnabled Then
                         If isShowMessage Then
-                            AppGlobal.Msg.Show(Me, MessageID.AcceptAbnormalMoved)
+                            AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付可能選挙なし)
                             strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                         End If
                         AppGlobal.Msg.mMsgScript = strMsg
@@ -458,7 +448,7 @@ Partial Public Class formReceive
                         If staVoter.IsDoubleDate(DateToInteger(AppGlobal.System.AcceptTransDate)) Then
 
                             If isShowMessage Then
-                                AppGlobal.Msg.Show(Me, MessageID.ER_011)    '2016/02/17 21:13:36 Add
+                                AppGlobal.Msg.Show(Me, MessageID.PERSONINF新住所地未登録)    '2016/02/17 21:13:36 Add
                                 strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                             End If
 
