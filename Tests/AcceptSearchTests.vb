@@ -18,10 +18,7 @@ Public Class AcceptSearchTests
     End Sub
 
     Private Function OpenAccept() As WebSession
-        Dim web As WebSession = mHost.NewSession()
-        web.Get("Login.aspx")
-        web.Post("btnLogin", New Dictionary(Of String, String) From {{"txtLoginID", "user1"}, {"txtPassword", "pw1"}})
-        Return web
+        Return mHost.LogIn("user1", "pw1")
     End Function
 
     ''' <summary>Clicks 検索 with the search fields cleared but the given ones (name, value, name, value...).</summary>

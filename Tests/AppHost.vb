@@ -48,6 +48,14 @@ Public Class AppHost
         Return New WebSession(BaseUrl)
     End Function
 
+    ''' <summary>A new session that has posted the Login form with this ID and password.</summary>
+    Public Function LogIn(ByVal id As String, ByVal password As String) As WebSession
+        Dim web As WebSession = NewSession()
+        web.Get("Login.aspx")
+        web.Post("btnLogin", New Dictionary(Of String, String) From {{"txtLoginID", id}, {"txtPassword", password}})
+        Return web
+    End Function
+
     ''' <summary>Reads this host's database over SqlClient, to check what a job wrote.</summary>
     Public Function Query(ByVal sql As String) As DataTable
         Using connection As New SqlConnection("Data Source=127.0.0.1," & Database.Port & ";Initial Catalog=App;User ID=app;Password=app;Pooling=False")

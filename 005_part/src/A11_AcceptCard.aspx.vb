@@ -245,6 +245,8 @@ Partial Public Class Accept
         ' overload reads them to decide whether the acceptance date is read-only.
         Me.Index = FormIndex.当日_投票
 
+        'エラーポップアップ初期化（下の初期化はポストバックで抜けるため、毎回ここで生成する）
+        Me.InitializeErrorBox(Me, AppGlobal.System)
         '基本動作初期化の実行
         Me.Initialize("当日BG", Me, Me.Index)
 

@@ -368,13 +368,13 @@ Title:
         Else
             Dim cScript As String = String.Empty
 
-            ''ブランクの項目があった時の処理
+            ''ブランクの項目があった時の処理（updateDeputy が出したメッセージはここで登録する）
             cScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "")
 
-            ''代理記載代理人入力がなくOK押下時にフォーカスをセットする。
+            ''代理記載代理人入力ダイアログは updateDeputy が登録済み（ACCEPT_2204）。
+            ''末尾の $('#cmb_DeputyReason').focus(); に続けると構文エラーになり、二重にも表示されるため登録しない。
             If cScript.IndexOf("jPromptDeputy") >= 0 Then
-                cScript = cScript.Replace("$('#" & Session("SELECT_TEXTBOX_ID").ToString & "').focus();",
-                                          "if (r == false) {$('#" & Session("SELECT_TEXTBOX_ID").ToString & "').focus();}")
+                cScript = String.Empty
             ElseIf cScript.Equals(String.Empty) Then
                 SetDefaultSearchFocus()
             End If

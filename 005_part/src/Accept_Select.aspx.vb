@@ -212,7 +212,7 @@ Public Class AcceptSelectList
             ' A missing or empty cookie leaves Integer.MinValue, which fails the index > -1 test
             ' below, so no selection is stored; a non-numeric value makes Integer.Parse throw.
             index = Integer.Parse(Request.Cookies("AcceptList").Value)
-            Request.Cookies("AcceptList").Value = String.Empty
+            Response.Cookies("AcceptList").Value = String.Empty
         End If
 
         If Session("SearchResultData") Is Nothing = False AndAlso index > -1 Then

@@ -869,10 +869,12 @@ Partial Public Class Accept
 
                     Dim setCookie As String = "var date=new Date();date.setTime(date.getTime()+(30*60*1000));Cookies.set('ShowMemo',true,{expires:date});"
 
-                    msgScript = AppGlobal.Msg.SetAcceptAlertScript(msgScript, _
+                    ' メモのアラート（PERSONINFメモ：本文はメモで置き換わる）。OKで申し送り画面へ移る。先のメッセージの後に続ける
+                    AppGlobal.Msg.Show(Me, MessageID.PERSONINFメモ, strMemo)
+                    Dim memoScript As String = AppGlobal.Msg.SetAcceptAlertScript(AppGlobal.Msg.mMsgScript, _
                                                                    "SetLockScreen('lockid');window.location = 'AcceptMemo.aspx';" & setCookie, "")
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SHOWMEMO", _
-                                    msgScript, True)
+                    msgScript = AppGlobal.Msg.SetAcceptAlertScript(msgScript, memoScript, "")
+                    ' 登録は下の ACCEPT_MSG が行う（ここでも登録するとアラートが二重に出る）
                 Else
 
                     Select Case Me.Request.Cookies(C_SHOWMEMO).Value

@@ -367,13 +367,11 @@ Partial Public Class Accept
 
             If acceptNeedSelectElection() = False Then
                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理登録不可画面)
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2400", AppGlobal.Msg.mMsgScript, True)
                 Return False
             End If
 
             If Me.DataVoteInfo.Rows.Count < 1 Then
                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票未実行)
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2401", AppGlobal.Msg.mMsgScript, True)
                 Return False
             End If
 
@@ -401,7 +399,6 @@ Partial Public Class Accept
                         If assignedVoteInfo.Length < 1 Then
                             '選択されている選挙の投票情報がない場合、この選挙は処理されません。
                             AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
-                            ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402", AppGlobal.Msg.mMsgScript, True)
                             r = False
                         End If
 
@@ -416,7 +413,6 @@ Partial Public Class Accept
                             If Not (keepVoteWay.Equals("3")) Then
                                 '投票方法が「3」でない投票情報は処理できません。
                                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
-                                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402_V", AppGlobal.Msg.mMsgScript, True)
                                 r = False
                             End If
                         End If
@@ -447,7 +443,6 @@ Partial Public Class Accept
             ' selection is reported with the same message as a bad one.
             If r AndAlso altCheckedElectionIndex.Count < 1 Then
                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2402", AppGlobal.Msg.mMsgScript, True)
                 r = False
             End If
 
