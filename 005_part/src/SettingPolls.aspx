@@ -1,0 +1,17 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="SettingPolls" ClientIDMode="Static" %>
+<!DOCTYPE html>
+<html>
+<head runat="server">
+    <meta charset="utf-8" />
+    <title>投票所設定｜当日投票システム</title>
+    <link rel="stylesheet" href="Scripts/App.css" />
+    <script src="node_modules/jquery/dist/jquery.min.js"></script>
+    <script src="node_modules/js-cookie/dist/js.cookie.min.js"></script>
+    <script src="Scripts/App.js"></script>
+</head>
+<body>
+    <form id="form1" runat="server">
+        <h1>投票所設定</h1>
+    </form>
+</body>
+</html>
