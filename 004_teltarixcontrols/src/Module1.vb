@@ -650,7 +650,7 @@ Public Module Module1
     ''' <param name="CD">CDデータ</param>
     ''' <param name="KATA">１：文字列、２：数(ZERO)、３：数(SPACE)</param>
     ''' <param name="Leg">長さ　０：トリム無し</param>
-    Public Function DispString(ByVal CD As Object, ByRef KATA As Byte, ByRef Leg As Short) As String
+    Public Function DispString(ByVal CD As Object, Optional ByRef KATA As Byte = 1, Optional ByRef Leg As Short = 0) As String
         '-------------------------------------------------------------------------------
         '   データの表示変換処理
         '-------------------------------------------------------------------------------
@@ -826,7 +826,7 @@ Public Module Module1
     ''' <param name="strErrNo">エラー番号</param>
     ''' <param name="intErrAns">エラーメッセージ種別(MsgBox定数)</param>
     ''' <returns>エラーメッセージ</returns>
-    Public Function gMsgBox(ByVal strMsg As String, ByVal strErrNo As String, ByRef intErrAns As Short) As String
+    Public Function gMsgBox(ByVal strMsg As String, ByVal strErrNo As String, Optional ByRef intErrAns As Short = 0) As String
 
 
         ' intErrAns is always returned as 0, and an empty code returns "".

@@ -245,6 +245,7 @@ Partial Public Class VoterList
                             Me._txt_tok_0.Text = DirectCast(param(i1), String)
                         Case SetNum.投票区名始
                             Me._lbl_tok_0.Text = DirectCast(param(i1), String)
+                            Me._hdn_tok_0.Value = DirectCast(param(i1), String)
                         Case SetNum.並び順
                             ' The stored order flag is a boxed Integer, so it matches here only as
                             ' Integer 0.
@@ -496,6 +497,7 @@ Partial Public Class VoterList
                 Me.Chk_fuzai_5.Checked = False
 
                 Me._optKeishiki_0.Checked = True
+                Me._optKeishiki_1.Checked = False
                 Me._optKeishiki_1.Enabled = False
                 Me.Cmb_Senkyo.Enabled = True
                 Me.Cmb_sort.Enabled = True
@@ -950,7 +952,7 @@ Partial Public Class VoterList
             mAccetp = 0
             ' The processing time with era is used both as the displayed reception time and by the
             ' time filter below.
-            PrintKey = AppGlobal.Format.ToJP(dt.Rows(i).Item("投票処理日時"), "gyy.MM.dd HH:mm", EraNameTextKind.WFontImperialYear)
+            PrintKey = AppGlobal.Format.ToJP(dt.Rows(i).Item("投票処理日時"), "gyy.MM.dd HH:mm", EraNameTextKind.UPPER)
             If Me._optNarabi_0.Checked Then
                 '並び順が名簿順
                 Select Case CType(dt.Rows(i).Item("投票状態"), Short)
@@ -981,15 +983,15 @@ Partial Public Class VoterList
                 End Select
             End If
             If Me._optNarabi_1.Checked = True AndAlso Me._optTime_0.Checked = True Then
-                ' PrintKey has the form "gyy.MM.dd HH:mm". Characters 11-12 and 14-15 hold the
-                ' hour and minute only while the text before the time is ten characters long. Hour
-                ' and minute are joined into one number, e.g. 07:30 becomes 730. The bounds are
-                ' joined the same way, e.g. 7 and "00" give 700, and 20 and "00" give 2000. Both
-                ' ends are inclusive, so 20:00 is kept and 20:01 is skipped.
-                If (CType(Mid(PrintKey, 11, 2) & Mid(PrintKey, 14, 2), Short)) < (CType(Me._i_junjo_0.Text & Me._i_hun_0.Text, Short)) Then
+                ' PrintKey has the form "gyy.MM.dd HH:mm", so its last five characters hold the
+                ' hour and minute whatever the width of the era year. Hour and minute are joined
+                ' into one number, e.g. 07:30 becomes 730. The bounds are joined the same way,
+                ' e.g. 7 and "00" give 700, and 20 and "00" give 2000. Both ends are inclusive,
+                ' so 20:00 is kept and 20:01 is skipped.
+                If (CType(Replace(Right(PrintKey, 5), ":", ""), Short)) < (CType(Me._i_junjo_0.Text & Me._i_hun_0.Text, Short)) Then
                     GoTo M_Nexti
                 End If
-                If (CType(Mid(PrintKey, 11, 2) & Mid(PrintKey, 14, 2), Short)) > (CType(Me._i_junjo_1.Text & Me._i_hun_1.Text, Short)) Then
+                If (CType(Replace(Right(PrintKey, 5), ":", ""), Short)) > (CType(Me._i_junjo_1.Text & Me._i_hun_1.Text, Short)) Then
                     GoTo M_Nexti
                 End If
             End If
@@ -1010,7 +1012,7 @@ Partial Public Class VoterList
                 mDataRow("投票者番号") = BarCode
                 mDataRow("フリガナ") = DispString(dt.Rows(i).Item("カナ氏名"))
                 mDataRow("氏名") = mDataRow("氏名") & DispString(dt.Rows(i).Item("漢字氏名"))
-                mDataRow("生年月日") = AppGlobal.Format.ToJP(AppGlobal.Format.ToStringNumber(DispNumber(dt.Rows(i).Item("生年月日")), "0000/00/00"), AppGlobal.System.PrtDateFormat, EraNameTextKind.WFontImperialYear)
+                mDataRow("生年月日") = AppGlobal.Format.ToJP(AppGlobal.Format.ToStringNumber(DispNumber(dt.Rows(i).Item("生年月日")), "0000/00/00"), AppGlobal.System.PrtDateFormat, EraNameTextKind.UPPER)
                 If DispString(dt.Rows(i).Item("性別")) = "1" Then
                     mDataRow("性別") = "男"
                 Else
@@ -1335,7 +1337,7 @@ M_Nexti:
                 mDataRow("投票者番号") = barItems(8)
                 mDataRow("フリガナ") = DispString(dt.Rows(i).Item("カナ氏名"))
                 mDataRow("氏名") = DispString(dt.Rows(i).Item("漢字氏名"))
-                mDataRow("生年月日") = AppGlobal.Format.ToJP(AppGlobal.Format.ToStringNumber(DispNumber(dt.Rows(i).Item("生年月日")), "0000/00/00"), AppGlobal.System.PrtDateFormat, EraNameTextKind.WFontImperialYear)
+                mDataRow("生年月日") = AppGlobal.Format.ToJP(AppGlobal.Format.ToStringNumber(DispNumber(dt.Rows(i).Item("生年月日")), "0000/00/00"), AppGlobal.System.PrtDateFormat, EraNameTextKind.UPPER)
                 If DispString(dt.Rows(i).Item("性別")) = "1" Then
                     mDataRow("性別") = "男"
                 Else
@@ -1652,7 +1654,7 @@ M_NEXI:
         End Try
     End Function
 
-    Protected Sub Cmb_Senkyo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cmb_Senkyo.TextChanged
+    Protected Sub Cmb_Senkyo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cmb_Senkyo.SelectedIndexChanged
         ' In count mode a new election changes the upper bound to that election's record count.
         ' Focus stays on the list unless the count is 0; in that case the no-data message sends
         ' focus to the place box.
