@@ -100,7 +100,7 @@ Partial Public Class VoteStateList
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
     Private Const SELECT_FORMAT As String = "gyy/MM/dd執行"
-    Private Const SELECT_FORMAT_ERA As EraNameTextKind = EraNameTextKind.Gengo
+    Private Const SELECT_FORMAT_ERA As EraNameTextKind = EraNameTextKind.NORMAL
     Private Const FORMAT_NUMBER As String = "###,##0"
     Private Const FORMAT_PERCENT As String = "##0.00"
     Private FORMAT_TILE_NOW As String
@@ -191,7 +191,7 @@ Partial Public Class VoteStateList
         '選挙より投票所情報の取得
         mPolls = Nothing
         If (objConstituency IsNot Nothing) And (AppGlobal.Terminal IsNot Nothing) Then
-            If (AppGlobal.Terminal.ModeKind = TerminalModeKind.PollingPlace) Then
+            If (AppGlobal.Terminal.ModeKind = TerminalModeKind.SPECIFIC) Then
                 ' 投票所機:投票所の名前が取れるよう設定
                 ReDim mPolls(0)
                 mPolls(0) = New CodeItemString(objConstituency.GetPollsName(AppGlobal.Terminal.PollsCode), AppGlobal.Terminal.PollsCode)
@@ -222,6 +222,12 @@ Partial Public Class VoteStateList
         mAllPollsCode = objConstUser.ArrAllPollsCode
         mAllPollsName = objConstUser.ArrAllPollsName
 
+    End Sub
+    ''' <summary>
+    ''' Used by ASP.NET to create the page. Page_Init sets the date and district fields on every
+    ''' request; the colours are not read anywhere on the page.
+    ''' </summary>
+    Public Sub New()
     End Sub
     Private Sub CloseButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         ' Clearing the flag makes the next visit start uncounted. Passing False to Redirect lets
@@ -343,7 +349,7 @@ Partial Public Class VoteStateList
         ' other session code shows that one district, and with no session code every district is
         ' shown.
         If (objFABase.MstConstituency IsNot Nothing) AndAlso (AppGlobal.Terminal IsNot Nothing) Then
-            If (AppGlobal.Terminal.ModeKind = TerminalModeKind.PollingPlace) Then
+            If (AppGlobal.Terminal.ModeKind = TerminalModeKind.SPECIFIC) Then
                 ' 投票所機:投票所の名前が取れるよう設定
                 ReDim mPolls(0)
                 mPolls(0) = New CodeItemString(objFABase.MstConstituency.GetPollsName(AppGlobal.Terminal.PollsCode), AppGlobal.Terminal.PollsCode)
@@ -368,7 +374,7 @@ Partial Public Class VoteStateList
 
         '前回の閉局実施時の現在時刻の取得・日付単位の時刻のリストを作成
         Dim pollsName As String = String.Empty
-        If AppGlobal.Terminal.ModeKind = TerminalModeKind.PollingPlace Then
+        If AppGlobal.Terminal.ModeKind = TerminalModeKind.SPECIFIC Then
             pollsName = mPolls(0).Text
         End If
 
@@ -1134,13 +1140,13 @@ Partial Public Class VoteStateList
         Dim sciptString As String
         Dim strScript As String
         If CmbPollsPlace.SelectedIndex < 0 Then
-            AppGlobal.Msg.Show(Me, MessageID.MSG_CONST_NOT_EXIST, "投票区")
+            AppGlobal.Msg.Show(Me, MessageID.OTHERINF項目未選択, "投票区")
             Page.ClientScript.RegisterStartupScript(Me.GetType(), "keyLoginID", AppGlobal.Msg.mMsgScript, True)
             CmbPollsPlace.Focus()
             Return
         End If
         If CmbElection.SelectedIndex < 0 Then
-            AppGlobal.Msg.Show(Me, MessageID.MSG_CONST_NOT_EXIST, "選挙名")
+            AppGlobal.Msg.Show(Me, MessageID.OTHERINF項目未選択, "選挙名")
             Page.ClientScript.RegisterStartupScript(Me.GetType(), "keyLoginID", AppGlobal.Msg.mMsgScript, True)
             CmbElection.Focus()
             Return
