@@ -28,7 +28,9 @@ trap stop EXIT INT TERM
 mono "$root/stubs/SqlServer/bin/Debug/net48/SqlServer.exe" --port "$sql_port" --db "$DATA_DIR/app.db" \
   --schema "$root/005_part/src/App_Data/schema.sql" > "$RUN_DIR/sqlserver.log" 2>&1 &
 pids+=($!)
-fastcgi-mono-server4 /applications=/App:"$WEB_ROOT"/ /socket=tcp:127.0.0.1:"$FCGI_PORT" \
+# The system settings the application loads at each login are saved back into its configuration, which
+# under Mono is web.config; with file watching on, each save would restart the application and lose its sessions.
+MONO_MANAGED_WATCHER=disabled fastcgi-mono-server4 /applications=/App:"$WEB_ROOT"/ /socket=tcp:127.0.0.1:"$FCGI_PORT" \
   > "$RUN_DIR/fastcgi.log" 2>&1 &
 pids+=($!)
 cat > "$RUN_DIR/nginx.conf" <<CONF
@@ -61,7 +63,7 @@ nginx -c "$RUN_DIR/nginx.conf" &
 pids+=($!)
 
 for _ in $(seq 1 100); do
-  grep -q listening "$RUN_DIR/sqlserver.log" 2>/dev/null && break
+  grep -q listening "$RUN_DIR/sqlserver.log" 2>/dev/null && (: < /dev/tcp/127.0.0.1/"$FCGI_PORT") 2>/dev/null && break
   sleep 0.2
 done
 echo "Login: http://127.0.0.1:$APP_PORT/App/Login.aspx"
