@@ -215,6 +215,8 @@ Public Class AcceptActionTests
     Public Sub LeaveButtonsOpenVoteStateVoterListAndLogin()
         For Each leave As String() In {({"btn7", "VoteStateList.aspx"}), ({"btn10", "VoterList.aspx"}), ({"btn11", "Login.aspx"})}
             Using web As WebSession = Open("")
+                ' 終了 closes the window in the browser, as Login's 終了 does, and posts nothing back.
+                Assert.Contains("id=""btn12"" onclick=""window.open(&#39;about:blank&#39;, &#39;_self&#39;).close(); return false;""", web.Html)
                 web.Post(leave(0))
                 Assert.EndsWith("/App/" & leave(1), web.Url.AbsolutePath)
             End Using

@@ -233,7 +233,7 @@
             <asp:LinkButton ID="btn9" runat="server" Text="取消" />
             <asp:LinkButton ID="btn10" runat="server" Text="選挙人名簿" />
             <asp:LinkButton ID="btn11" runat="server" Text="ログアウト" />
-            <asp:LinkButton ID="btn12" runat="server" Text="終了" />
+            <asp:LinkButton ID="btn12" runat="server" Text="終了" OnClientClick="window.open('about:blank', '_self').close(); return false;" />
         </div>
     </form>
 </body>
