@@ -75,6 +75,18 @@ Public Class AcceptSearchTests
     End Sub
 
     <Fact>
+    Public Sub BarcodeSearchShowsVoterAndFillsTheNumberFieldsFromTheCode()
+        Using web As WebSession = OpenAccept()
+            ' What App.js sends for Enter in the barcode field holding a whole code (投票区 3 digits, 簿冊, 頁 and 行 2 each).
+            web.SetCookie("SearchKind", "2")
+            Dim html As String = Search(web, "txtPollsCode", "001010201")
+            Assert.Equal("鈴木　一郎", Label(html, "lblNameKanji"))
+            Dim fields As Dictionary(Of String, String) = WebSession.FormFields(html)
+            Assert.Equal({"001", "01", "02", "01"}, {fields("txtPollsCode"), fields("txtBookNum"), fields("txtPageNum"), fields("txtLineNum")})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub KanaAndBirthdaySearchOfSeveralOpensSelectListAndSelectBringsChosenVoterBack()
         Using web As WebSession = OpenAccept()
             Dim html As String = Search(web, "txtNameKana", "ｽｽﾞｷ", "txtBirthday", "1980/01/01")

@@ -320,7 +320,9 @@
         });
     };
 
-    // A11_AcceptCard.aspx.vb: kept for the page's own key handling. "@1" stands for a quote.
+    // A11_AcceptCard.aspx.vb, on the page's first load only: the barcode field, the barcode's digit count,
+    // the confirmation script and the last roll-number field, for the key handling below. "@1" stands for
+    // a quote. Kept in sessionStorage, since each postback loads the page anew.
     window.SetSearchInfo = function (barcodeName, digits, messageScript, listNumberEndName) {
         window.SearchInfo = {
             barcodeName: barcodeName,
@@ -328,7 +330,40 @@
             messageScript: String(messageScript || '').replace(/@1/g, "'"),
             listNumberEndName: listNumberEndName
         };
+        try { window.sessionStorage.setItem('SearchInfo', JSON.stringify(window.SearchInfo)); } catch (e) { }
     };
+
+    // Accept.aspx: Enter in a search field posts back btnSearch with the SearchKind cookie that
+    // btnSearch_Click (Accept.3.aspx.vb) reads: 2 (バーコード) from the barcode field holding a whole
+    // code, 4 (名簿番号) from the last roll-number field, 900 (氏名検索) from the name fields, 901 (検索)
+    // from the others. A scan while a voter is shown and not yet accepted (the accept button is live:
+    // the server enables it only for a shown voter with an election ticked that is not yet voted)
+    // first asks with the confirmation script, and searches only on OK.
+    $(function () {
+        var info = window.SearchInfo;
+        if (!info) {
+            try { info = parseJson(window.sessionStorage.getItem('SearchInfo') || ''); } catch (e) { info = {}; }
+        }
+        if (!info.barcodeName || !$('[name="' + info.barcodeName + '"]').length) { return; }
+        $('#divLeft').on('keydown', 'input[type=text]', function (e) {
+            if (e.keyCode !== 13) { return true; }
+            var kind = 901, script = info.messageScript;
+            if (this.name === info.barcodeName && this.value.length >= info.digits) { kind = 2; }
+            else if (this.name === info.listNumberEndName) { kind = 4; }
+            else if (this.id === 'txtNameKana' || this.id === 'txtNameKanji') { kind = 900; }
+            function search() {
+                Cookies.set('SearchKind', String(kind));
+                eval($('#btnSearch').attr('href'));
+                window.lockScreen('lockid');
+            }
+            if (kind === 2 && script && $('#btnAccept').length && !$('#btnAccept').is('[disabled]')) {
+                eval(script.substring(0, script.lastIndexOf(');')) + ',function(r){if(r===true){search();}});');
+            } else {
+                search();
+            }
+            return false;
+        });
+    });
 
     // A11_AcceptCard.aspx.vb: JSON [{no, year, era, era_a}] (FormatValue.vb).
     window.GetEraInfo = function (json) {
