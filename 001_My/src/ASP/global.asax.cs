@@ -34,8 +34,8 @@ namespace ASP
             System.String sRequestedPage = "";
             System.String sLoginPage = "";
 
-            sRequestedPage = Request.ApplicationPath+"/Login.aspx";
-            sLoginPage = Request.ApplicationPath+"/Login.aspx";
+            sRequestedPage = Request.ApplicationPath.TrimEnd('/')+"/Login.aspx";
+            sLoginPage = Request.ApplicationPath.TrimEnd('/')+"/Login.aspx";
 
             if (Request.FilePath != sRequestedPage)
             {
