@@ -3,7 +3,7 @@
 # root mounted at /App, and nginx on 127.0.0.1 in front of it. Ctrl+C (or SIGTERM) stops all three.
 # Settings (environment):
 #   APP_PORT   nginx port on 127.0.0.1 (8080)           FCGI_PORT  fastcgi port on 127.0.0.1 (9000)
-#   DATA_DIR   folder of the database file (./data)     WEB_ROOT   web root (./005_part/src)
+#   DATA_DIR   folder of the database file (./data)     WEB_ROOT   web root (./App)
 #   RUN_DIR    nginx config, logs, pid (DATA_DIR/run)   NO_BUILD=1 skips the build
 # The stand-in's port is the one in WEB_ROOT/web.config's ClientSqlServer connection string.
 set -euo pipefail
@@ -11,7 +11,7 @@ root=$(cd "$(dirname "$0")" && pwd)
 APP_PORT=${APP_PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
 DATA_DIR=$(mkdir -p "${DATA_DIR:-$root/data}" && cd "${DATA_DIR:-$root/data}" && pwd)
-WEB_ROOT=$(cd "${WEB_ROOT:-$root/005_part/src}" && pwd)
+WEB_ROOT=$(cd "${WEB_ROOT:-$root/App}" && pwd)
 RUN_DIR=${RUN_DIR:-$DATA_DIR/run}
 export MONO_IOMAP=all
 
@@ -26,7 +26,7 @@ stop() { trap - EXIT INT TERM; kill "${pids[@]}" 2>/dev/null || true; wait 2>/de
 trap stop EXIT INT TERM
 
 mono "$root/stubs/SqlServer/bin/Debug/net48/SqlServer.exe" --port "$sql_port" --db "$DATA_DIR/app.db" \
-  --schema "$root/005_part/src/App_Data/schema.sql" > "$RUN_DIR/sqlserver.log" 2>&1 &
+  --schema "$root/App/App_Data/schema.sql" > "$RUN_DIR/sqlserver.log" 2>&1 &
 pids+=($!)
 # The system settings the application loads at each login are saved back into its configuration, which
 # under Mono is web.config; with file watching on, each save would restart the application and lose its sessions.

@@ -18,7 +18,7 @@ Public Class AppHost
     Protected Sub New(ByVal dataFiles As String())
         Database = New StandIn(StandIn.FreePort(), {"app-data.sql"}.Concat(dataFiles).Select(Function(f) IO.File.ReadAllText(IO.Path.Combine(StandIn.Root, "Tests/Data", f))).ToArray())
         WebRoot = IO.Path.Combine(Database.Folder, "web")
-        Dim source As String = IO.Path.Combine(StandIn.Root, "005_part/src")
+        Dim source As String = IO.Path.Combine(StandIn.Root, "App")
         IO.Directory.CreateDirectory(WebRoot)
         For Each entry As String In IO.Directory.GetFileSystemEntries(source)
             Dim name As String = IO.Path.GetFileName(entry)

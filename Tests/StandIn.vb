@@ -23,7 +23,7 @@ Public Class StandIn
     Public Sub New(ByVal port As Integer, ByVal ParamArray sqlTexts As String())
         Me.Port = port
         IO.Directory.CreateDirectory(Folder)
-        Dim args As String = "--db """ & DatabaseFile & """ --schema """ & IO.Path.Combine(Root, "005_part/src/App_Data/schema.sql") & """"
+        Dim args As String = "--db """ & DatabaseFile & """ --schema """ & IO.Path.Combine(Root, "App/App_Data/schema.sql") & """"
         For i As Integer = 0 To sqlTexts.Length - 1
             Dim file As String = IO.Path.Combine(Folder, "data" & i & ".sql")
             IO.File.WriteAllText(file, sqlTexts(i))
@@ -38,7 +38,7 @@ Public Class StandIn
 
     ''' <summary>Serves the database on Port until disposed.</summary>
     Public Sub Listen()
-        mProcess = StartMono("--port " & Port & " --db """ & DatabaseFile & """ --schema """ & IO.Path.Combine(Root, "005_part/src/App_Data/schema.sql") & """")
+        mProcess = StartMono("--port " & Port & " --db """ & DatabaseFile & """ --schema """ & IO.Path.Combine(Root, "App/App_Data/schema.sql") & """")
         Dim listening As New Threading.ManualResetEventSlim()
         AddHandler mProcess.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing AndAlso e.Data.Contains("listening") Then listening.Set()
         AddHandler mProcess.ErrorDataReceived, Sub(sender, e) Return
