@@ -38,7 +38,7 @@
         </div>
 
         <div id="divLeft">
-            <!-- 番号入力欄：列の順（投票区・簿冊・頁・行・性別・執行ID・執行日・町名）はFormAccept.aspx.vbの表示列と同じ -->
+            <!-- 番号入力欄：列の順（投票区・簿冊・頁・行・性別・執行ID・執行日・町名）はAccept.Search.vbの表示列と同じ -->
             <table id="tblNumberField" runat="server" width="640">
                 <tr runat="server">
                     <td runat="server"><asp:Label ID="lblPollsCode" runat="server" Text="投票区" /></td>
@@ -157,7 +157,7 @@
                         </tr>
                     </table>
 
-                    <!-- 列の順は AcceptSearch.aspx.vb の dat受付一覧（17列）。選択のCheckBoxは Cells(0).Controls(1) -->
+                    <!-- 列の順は Accept.ShowData.vb の dat受付一覧（17列）。選択のCheckBoxは Cells(0).Controls(1) -->
                     <asp:GridView ID="grdElectionList" runat="server" AutoGenerateColumns="false" CssClass="grid">
                         <Columns>
                             <asp:TemplateField HeaderText="選択">

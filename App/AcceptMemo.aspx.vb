@@ -10,7 +10,7 @@ Public Class AcceptMemo
     Protected WithEvents lblMemo As Global.System.Web.UI.WebControls.Label
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' 受付画面が Session("VoterData") の 7 番目に置いた選挙人台帳の行（FormAccept.aspx.vb searchVoter）
+        ' 受付画面が Session("VoterData") の 7 番目に置いた選挙人台帳の行（Accept.Search.vb searchVoter）
         Dim voterData As ArrayList = TryCast(Session("VoterData"), ArrayList)
         If voterData Is Nothing Then Exit Sub
         Dim datVoter As DataRow = DirectCast(voterData(7), DataRow)

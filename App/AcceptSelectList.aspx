@@ -28,7 +28,7 @@
         </div>
         <p>該当する選挙人が複数います。行を選んで「選択」を押してください。</p>
 
-        <!-- 列の順は Accept_Select.aspx.vb の grdCol（10列）。grdVoterHead は見出し用で同じ列を持つ -->
+        <!-- 列の順は AcceptSelectList.aspx.vb の grdCol（10列）。grdVoterHead は見出し用で同じ列を持つ -->
         <asp:Panel ID="pnlResultHead" runat="server">
             <asp:GridView ID="grdVoterHead" runat="server" AutoGenerateColumns="false" CssClass="grid">
                 <Columns>

@@ -111,7 +111,7 @@
     window.jWarn = messageBox('warn', 'ifCallback');
 
     // jPromptReject(title, '{"code":"text",...}', options, callback(rs)): rs = chosen code, or null
-    // on Cancel. SA0120.aspx.vb stores rs in cookie RejectValue and re-posts btn5.
+    // on Cancel. Accept.Vote.vb stores rs in cookie RejectValue and re-posts btn5.
     window.jPromptReject = function (title, list) {
         var t = tail(arguments, 2), data = parseJson(list), $sel;
         openDialog({ title: title, opts: t.opts, fns: t.fns, cancel: true, cancelValue: null,
@@ -216,13 +216,13 @@
         clockTimer = window.setInterval(tick, 1000);
     };
 
-    // The key-kind cookies are read once by btnSearch/btnAccept (Accept.3.aspx.vb).
+    // The key-kind cookies are read once by btnSearch/btnAccept (Accept.Buttons.vb).
     window.ClearCookie = function () {
         Cookies.remove('SearchKind');
         Cookies.remove('AcceptKind');
     };
 
-    // Blinks the accept button while an acceptance is pending (FormAcceptData.aspx.vb).
+    // Blinks the accept button while an acceptance is pending (Accept.Update.vb).
     var flashTimer = null;
     window.SetBtnFlash = function (on) {
         var $b = $('#btnAccept');
@@ -266,10 +266,10 @@
         return this;
     };
 
-    /* ---------------- voter selection list (Accept_Select.aspx.vb) ---------------- */
+    /* ---------------- voter selection list (AcceptSelectList.aspx.vb) ---------------- */
 
     // Row click: highlight the row (and every piece with class tblRow<index>), and store the row
-    // index in cookie AcceptList, which btnSelect_Click reads (Accept_Select.aspx.vb).
+    // index in cookie AcceptList, which btnSelect_Click reads (AcceptSelectList.aspx.vb).
     window.SelectRow = function (row, index) {
         $('.app_selected').removeClass('app_selected');
         $(row).add('.tblRow' + index).addClass('app_selected');
@@ -320,7 +320,7 @@
         });
     };
 
-    // A11_AcceptCard.aspx.vb, on the page's first load only: the barcode field, the barcode's digit count,
+    // Accept.Load.vb, on the page's first load only: the barcode field, the barcode's digit count,
     // the confirmation script and the last roll-number field, for the key handling below. "@1" stands for
     // a quote. Kept in sessionStorage, since each postback loads the page anew.
     window.SetSearchInfo = function (barcodeName, digits, messageScript, listNumberEndName) {
@@ -334,7 +334,7 @@
     };
 
     // Accept.aspx: Enter in a search field posts back btnSearch with the SearchKind cookie that
-    // btnSearch_Click (Accept.3.aspx.vb) reads: 2 (バーコード) from the barcode field holding a whole
+    // btnSearch_Click (Accept.Buttons.vb) reads: 2 (バーコード) from the barcode field holding a whole
     // code, 4 (名簿番号) from the last roll-number field, 900 (氏名検索) from the name fields, 901 (検索)
     // from the others. A scan while a voter is shown and not yet accepted (the accept button is live:
     // the server enables it only for a shown voter with an election ticked that is not yet voted)
@@ -365,7 +365,7 @@
         });
     });
 
-    // A11_AcceptCard.aspx.vb: JSON [{no, year, era, era_a}] (FormatValue.vb).
+    // Accept.Load.vb: JSON [{no, year, era, era_a}] (FormatValue.vb).
     window.GetEraInfo = function (json) {
         var v = parseJson(json);
         window.EraList = Array.isArray(v) ? v : [];
