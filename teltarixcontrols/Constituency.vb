@@ -203,9 +203,9 @@ Public Class Constituency
                         ' All eight new tables are emptied before the copy, inside the same
                         ' transaction. A failed copy therefore rolls the deletes back too.
                         strSQL = "DELETE FROM " & strNames(i) & ";"
-                        For ex As Integer = 0 To lstTrans.Length - 1
-                            lstCommand(ex).CommandText = strSQL
-                            lstCommand(ex).ExecuteNonQuery()
+                        For cmd As Integer = 0 To lstTrans.Length - 1
+                            lstCommand(cmd).CommandText = strSQL
+                            lstCommand(cmd).ExecuteNonQuery()
                         Next
                     Next
                 Catch ex As Exception
@@ -342,8 +342,8 @@ Public Class Constituency
                                                 ' stored as 16711680 (0xFF0000). getColor later
                                                 ' reads the stored value with FromArgb, so the same
                                                 ' swap applies on the way back in.
-                                                Dim objColor As Color = System.Drawing.Color.FromArgb(CInt(&HFF000000) + intBackColor)
-                                                intBackColor = CInt(objColor.B) * CInt(&H10000) + CInt(objColor.G) * CInt(&H100) + CInt(objColor.R)
+                                                Dim objColor As Color = System.Drawing.Color.FromArgb(&HFF000000 + intBackColor)
+                                                intBackColor = CInt(objColor.B) * &H10000 + CInt(objColor.G) * &H100 + CInt(objColor.R)
                                             Else
                                                 intBackColor = Integer.MinValue
                                             End If
@@ -441,9 +441,9 @@ Public Class Constituency
 
                                 strSQL &= dbOperate.GetServerNowSql & ","
                                 strSQL &= "'" & infUser.UserID.Replace("'", "''") & "');"
-                                For ex As Integer = 0 To lstTrans.Length - 1
-                                    lstCommand(ex).CommandText = strSQL
-                                    lstCommand(ex).ExecuteNonQuery()
+                                For cmd As Integer = 0 To lstTrans.Length - 1
+                                    lstCommand(cmd).CommandText = strSQL
+                                    lstCommand(cmd).ExecuteNonQuery()
                                 Next
 
                                 datCol.Clear()
@@ -507,9 +507,9 @@ Public Class Constituency
                             strSQL &= "'"
                             strSQL &= infUser.UserID.Replace("'", "''")
                             strSQL &= "');"
-                            For ex As Integer = 0 To lstTrans.Length - 1
-                                lstCommand(ex).CommandText = strSQL
-                                lstCommand(ex).ExecuteNonQuery()
+                            For cmd As Integer = 0 To lstTrans.Length - 1
+                                lstCommand(cmd).CommandText = strSQL
+                                lstCommand(cmd).ExecuteNonQuery()
                             Next
                             strSQL = String.Empty
                         Next
@@ -558,9 +558,9 @@ Public Class Constituency
                                         strSQL &= "'"
                                         strSQL &= infUser.UserID.Replace("'", "''")
                                         strSQL &= "');"
-                                        For ex As Integer = 0 To lstTrans.Length - 1
-                                            lstCommand(ex).CommandText = strSQL
-                                            lstCommand(ex).ExecuteNonQuery()
+                                        For cmd As Integer = 0 To lstTrans.Length - 1
+                                            lstCommand(cmd).CommandText = strSQL
+                                            lstCommand(cmd).ExecuteNonQuery()
                                         Next
                                         strSQL = String.Empty
                                     End If
@@ -584,9 +584,9 @@ Public Class Constituency
                         If strOldMasterIDs(i).Length > 0 Then
                             If dtOldMasters(i).Rows.Count > 0 Then
                                 strSQL = "DELETE FROM SENCOM WHERE [c_id]='" & strOldMasterIDs(i) & "';"
-                                For ex As Integer = 0 To lstTrans.Length - 1
-                                    lstCommand(ex).CommandText = strSQL
-                                    lstCommand(ex).ExecuteNonQuery()
+                                For cmd As Integer = 0 To lstTrans.Length - 1
+                                    lstCommand(cmd).CommandText = strSQL
+                                    lstCommand(cmd).ExecuteNonQuery()
                                 Next
                                 strSQL = String.Empty
                             End If
@@ -627,9 +627,9 @@ Public Class Constituency
                     End Select
                     If strSQL.Length > 0 Then
                         Try
-                            For ex As Integer = 0 To lstTrans.Length - 1
-                                lstCommand(ex).CommandText = strSQL
-                                lstCommand(ex).ExecuteNonQuery()
+                            For cmd As Integer = 0 To lstTrans.Length - 1
+                                lstCommand(cmd).CommandText = strSQL
+                                lstCommand(cmd).ExecuteNonQuery()
                             Next
                         Catch ex As Exception
                             errNow = New ExceptionDbUpdate(ex.Message, ex, strSQL)
@@ -776,9 +776,9 @@ Public Class Constituency
                         ' Only the two ward tables are emptied. The other TableNames entries are
                         ' skipped by Continue For.
                         strSQL = "DELETE FROM " & strNames(i) & ";"
-                        For ex As Integer = 0 To lstTrans.Length - 1
-                            lstCommand(ex).CommandText = strSQL
-                            lstCommand(ex).ExecuteNonQuery()
+                        For cmd As Integer = 0 To lstTrans.Length - 1
+                            lstCommand(cmd).CommandText = strSQL
+                            lstCommand(cmd).ExecuteNonQuery()
                         Next
                     Next
                 Catch ex As Exception
@@ -850,9 +850,9 @@ Public Class Constituency
 
                                     strSQL &= dbOperate.GetServerNowSql & ","
                                     strSQL &= "'" & infUser.UserID.Replace("'", "''") & "');"
-                                    For ex As Integer = 0 To lstTrans.Length - 1
-                                        lstCommand(ex).CommandText = strSQL
-                                        lstCommand(ex).ExecuteNonQuery()
+                                    For cmd As Integer = 0 To lstTrans.Length - 1
+                                        lstCommand(cmd).CommandText = strSQL
+                                        lstCommand(cmd).ExecuteNonQuery()
                                     Next
 
                                 End If
@@ -871,9 +871,9 @@ Public Class Constituency
                     ' The ward columns are dropped only after every row was copied.
                     strSQL = "ALTER TABLE " & strNames(TableNames.開票区情報)
                     strSQL &= " DROP COLUMN 行政区コード,行政区名,選挙管理委員長名;"
-                    For ex As Integer = 0 To lstCommand.Length - 1
-                        lstCommand(ex).CommandText = strSQL
-                        lstCommand(ex).ExecuteNonQuery()
+                    For cmd As Integer = 0 To lstCommand.Length - 1
+                        lstCommand(cmd).CommandText = strSQL
+                        lstCommand(cmd).ExecuteNonQuery()
                     Next
 
                 Catch ex As Exception
@@ -1441,12 +1441,12 @@ Public Class Constituency
 
         If mListAccept.Count > 0 Then
             Dim itms(mListAccept.Count - 1) As CodeItemString
-            Dim items As AcceptInfo
+            Dim infAccept As AcceptInfo
             For i As Integer = 0 To mListAccept.Count - 1
-                items = DirectCast(mListAccept(i), AcceptInfo)
-                itms(i) = New CodeItemString(items.Name, items.Code)
+                infAccept = DirectCast(mListAccept(i), AcceptInfo)
+                itms(i) = New CodeItemString(infAccept.Name, infAccept.Code)
             Next
-            items = Nothing
+            infAccept = Nothing
             Return itms
         Else
             Return New CodeItemString() {}
@@ -1556,21 +1556,21 @@ Public Class Constituency
             End If
         Next
 
-        Dim strChairs() As String
+        Dim strNames() As String
         If lstOrg.Count > 0 Then
-            ReDim strChairs(lstOrg.Count - 1)
+            ReDim strNames(lstOrg.Count - 1)
         Else
-            ReDim strChairs(-1)
+            ReDim strNames(-1)
         End If
 
         For i As Integer = 0 To lstOrg.Count - 1
-            strChairs(i) = DirectCast(lstOrg(i), AcceptInfo).Name
+            strNames(i) = DirectCast(lstOrg(i), AcceptInfo).Name
         Next
 
         lstOrg.Clear()
         lstOrg = Nothing
 
-        Return strChairs
+        Return strNames
 
     End Function
 
@@ -1629,9 +1629,8 @@ Public Class Constituency
 
         ' An empty or Nothing kind lists every kind.
         If String.IsNullOrEmpty(strKind) Then Return GetConstituencyArray()
-        Dim klds As ElectionKind = getElectionKind(strKind)
 
-        Return GetConstituencyArray(klds)
+        Return GetConstituencyArray(getElectionKind(strKind))
 
     End Function
 
@@ -1888,12 +1887,12 @@ Public Class Constituency
 
         If mListPolls.Count > 0 Then
             Dim items(mListPolls.Count - 1) As CodeItemString
-            Dim lists As PollsInfo
+            Dim infPolls As PollsInfo
             For i As Integer = 0 To mListPolls.Count - 1
-                lists = DirectCast(mListPolls(i), PollsInfo)
-                items(i) = New CodeItemString(lists.Name, lists.Code)
+                infPolls = DirectCast(mListPolls(i), PollsInfo)
+                items(i) = New CodeItemString(infPolls.Name, infPolls.Code)
             Next
-            lists = Nothing
+            infPolls = Nothing
             Return items
         Else
             Return New CodeItemString() {}
@@ -2116,10 +2115,10 @@ Public Class Constituency
 
         If strCode IsNot Nothing Then
             For i As Integer = 0 To mListPolls.Count - 1
-                Dim infList As PollsInfo = DirectCast(mListPolls(i), PollsInfo)
-                If infList.Code.Equals(strCode) Then
-                    If Not infList.Color.Equals(System.Drawing.Color.Empty) Then
-                        retColor = infList.Color
+                Dim infPolls As PollsInfo = DirectCast(mListPolls(i), PollsInfo)
+                If infPolls.Code.Equals(strCode) Then
+                    If Not infPolls.Color.Equals(System.Drawing.Color.Empty) Then
+                        retColor = infPolls.Color
                     End If
                     Exit For
                 End If
@@ -2506,7 +2505,7 @@ Public Class Constituency
 
         Try
 
-            ' Indexes 0 to 7 follow TableNames order, which the hard-coded tbls indexes in the
+            ' Indexes 0 to 7 follow TableNames order, which the tbls indexes in the
             ' loader calls below rely on.
             For i As Integer = 0 To tbls.Length - 1
                 Select Case i
@@ -2571,11 +2570,11 @@ Public Class Constituency
             ' The order matters. Counting districts link PollsInfo objects already loaded,
             ' constituencies and wards link CountingInfo objects, and terminals link both wards
             ' and counting districts.
-            getDataPolls(tbls(0))
-            getDataCounting(tbls(1), tbls(0))
-            getDataConstituency(tbls(2), tbls(5))
-            getDataAccept(tbls(3), tbls(7))
-            getDataWard(tbls(4), tbls(6))
+            getDataPolls(tbls(TableNames.投票区情報))
+            getDataCounting(tbls(TableNames.開票区情報), tbls(TableNames.投票区情報))
+            getDataConstituency(tbls(TableNames.選挙区情報), tbls(TableNames.選挙区内開票区情報))
+            getDataAccept(tbls(TableNames.受付場所情報), tbls(TableNames.受付可能開票区情報))
+            getDataWard(tbls(TableNames.行政区情報), tbls(TableNames.行政区内開票区情報))
             getDataTerminal(tbls(idxTerminal))
 
         Catch ex As Exception
@@ -2753,8 +2752,7 @@ Public Class Constituency
         End If
 
         If intValue >= 0 And intValue <= 16777215 Then
-            Dim c As System.Drawing.Color = System.Drawing.Color.FromArgb(-16777216 + intValue)
-            Return c
+            Return System.Drawing.Color.FromArgb(-16777216 + intValue)
         Else
             Return Color.Empty
         End If

@@ -3179,7 +3179,7 @@ Public Class FormBasisAcceptBase
                                 ' Death, loss of nationality or a declaration of disappearance
                                 ' close every period, keep this change's name and stop reading
                                 ' further changes.
-                                returnVoter.SetDisenabled(0, PeriodKind.失権, strName)
+                                returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, PeriodKind.失権, strName)
                                 Exit For
                             Case ChangeCodeKind00.国外転出
                                 returnVoter.SetMoved(code, Me.GetInteger(dr.Item("異動日")))
@@ -3189,28 +3189,28 @@ Public Class FormBasisAcceptBase
                                 ' when a move date is recorded. With overseas acceptance off,
                                 ' every kind ends on the move date.
                                 If AppGlobal.System.AcceptOversea > 0 Then
-                                    returnVoter.SetDoubleStart(0, Me.getVoterState_GetDoubleDate(dr))
-                                    returnVoter.SetDoubleDate(0, Me.getVoterState_GetDateDouble(dr))
+                                    returnVoter.SetDoubleStart(InfoVoterState.INDEX_NORMAL, Me.getVoterState_GetDoubleDate(dr))
+                                    returnVoter.SetDoubleDate(InfoVoterState.INDEX_NORMAL, Me.getVoterState_GetDateDouble(dr))
                                     Dim enumPeriodKind As PeriodKind = PeriodKind.国外転出
                                     Dim intEraceDate As Integer = Me.getVoterState_GetEraceDate(dr)
-                                    returnVoter.SetPeriodEnd(0, intEraceDate, enumPeriodKind)
+                                    returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, intEraceDate, enumPeriodKind)
 
                                     Dim intChangeDate As Integer = Me.getVoterState_GetChangeDate(dr)
-                                    returnVoter.SetPeriodEnd(0, ElectionWorkKind.市政, intChangeDate, enumPeriodKind)
+                                    returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, ElectionWorkKind.市政, intChangeDate, enumPeriodKind)
                                     If Me.GetInteger(dr.Item("異動日")) <> Integer.MinValue Then
-                                        returnVoter.SetPeriodEnd(0, ElectionWorkKind.県政, intChangeDate, enumPeriodKind)
+                                        returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, ElectionWorkKind.県政, intChangeDate, enumPeriodKind)
                                     End If
                                 Else
                                     Dim intChangeDate As Integer = Me.getVoterState_GetChangeDate(dr)
-                                    returnVoter.SetPeriodEnd(0, intChangeDate, PeriodKind.国外転出)
+                                    returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, intChangeDate, PeriodKind.国外転出)
                                 End If
                             Case ChangeCodeKind00.県外転出, ChangeCodeKind00.県内転出
                                 returnVoter.SetMoved(code, Me.GetInteger(dr.Item("異動日")))
                                 ' A move on 20240115 gives a double-district start of 20240415. It
                                 ' also gives an erase date of 20240515, which becomes 20240514
                                 ' unless ForMnthErsn is set.
-                                returnVoter.SetDoubleStart(0, Me.getVoterState_GetDoubleDate(dr))
-                                returnVoter.SetDoubleDate(0, Me.getVoterState_GetDateDouble(dr))
+                                returnVoter.SetDoubleStart(InfoVoterState.INDEX_NORMAL, Me.getVoterState_GetDoubleDate(dr))
+                                returnVoter.SetDoubleDate(InfoVoterState.INDEX_NORMAL, Me.getVoterState_GetDateDouble(dr))
 
                                 Dim enumPeriodKind As PeriodKind
                                 If code = ChangeCodeKind00.県外転出 Then
@@ -3219,24 +3219,24 @@ Public Class FormBasisAcceptBase
                                     enumPeriodKind = PeriodKind.県内転出
                                 End If
                                 Dim intEraceDate As Integer = Me.getVoterState_GetEraceDate(dr)
-                                returnVoter.SetPeriodEnd(0, intEraceDate, enumPeriodKind)
+                                returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, intEraceDate, enumPeriodKind)
 
                                 Dim intChangeDate As Integer = Me.getVoterState_GetChangeDate(dr)
-                                returnVoter.SetPeriodEnd(0, ElectionWorkKind.市政, intChangeDate, enumPeriodKind)
+                                returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, ElectionWorkKind.市政, intChangeDate, enumPeriodKind)
                                 ' A move within the prefecture keeps prefecture elections open.
                                 ' Only a move out of the prefecture ends them on the move date.
-                                If code = ChangeCodeKind00.県外転出 Then returnVoter.SetPeriodEnd(0, ElectionWorkKind.県政, intChangeDate, enumPeriodKind)
+                                If code = ChangeCodeKind00.県外転出 Then returnVoter.SetPeriodEnd(InfoVoterState.INDEX_NORMAL, ElectionWorkKind.県政, intChangeDate, enumPeriodKind)
                             Case ChangeCodeKind00.職権消除
                                 ' Unless ErasedCanVote is set, ex officio deletion closes
                                 ' everything and stops reading further changes. Otherwise only
                                 ' prefecture and city elections are closed, and national ones stay
                                 ' open.
                                 If Not AppGlobal.System.ErasedCanVote Then
-                                    returnVoter.SetDisenabled(0, PeriodKind.職権消除, strName)
+                                    returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, PeriodKind.職権消除, strName)
                                     Exit For
                                 Else
-                                    returnVoter.SetDisenabled(0, CType(ElectionWorkKind.県政, ElectionWorkKind), PeriodKind.職権消除)
-                                    returnVoter.SetDisenabled(0, CType(ElectionWorkKind.市政, ElectionWorkKind), PeriodKind.職権消除)
+                                    returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, ElectionWorkKind.県政, PeriodKind.職権消除)
+                                    returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, ElectionWorkKind.市政, PeriodKind.職権消除)
                                 End If
                         End Select
                     End If
@@ -3251,10 +3251,10 @@ Public Class FormBasisAcceptBase
                                 If code = ChangeCodeKind01.新住所地 Then
                                     ' A new-address change clears the double-district start,
                                     ' overwriting any date set by an earlier transfer.
-                                    returnVoter.SetDoubleStart(0, Integer.MaxValue, True)
+                                    returnVoter.SetDoubleStart(InfoVoterState.INDEX_NORMAL, Integer.MaxValue, True)
                                 End If
                                 If Not ChangeCode.HasSuffrage01(code) Then
-                                    returnVoter.SetDisenabled(0, PeriodKind.失権, strName)
+                                    returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, PeriodKind.失権, strName)
                                     Exit For
                                 End If
                             Case ElectionListKind.農業委員会
@@ -3264,10 +3264,10 @@ Public Class FormBasisAcceptBase
                             Case ElectionListKind.国民投票
                                 Dim code As ChangeCodeKind91 = ChangeCode.GetChangeKind91(dr.Item("異動事由コード"))
                                 If code = ChangeCodeKind91.他市登録 Then
-                                    returnVoter.SetDoubleStart(0, Integer.MaxValue, True)
+                                    returnVoter.SetDoubleStart(InfoVoterState.INDEX_NORMAL, Integer.MaxValue, True)
                                 End If
                                 If Not ChangeCode.HasSuffrage91(code) Then
-                                    returnVoter.SetDisenabled(0, PeriodKind.失権, strName)
+                                    returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, PeriodKind.失権, strName)
                                     Exit For
                                 End If
                         End Select
@@ -3281,8 +3281,8 @@ Public Class FormBasisAcceptBase
                     ' end, which needs isOverwrite because that row starts closed.
                     If Not intRestore = Integer.MinValue And returnVoter.IsMoved Then
                         returnVoter.Restore = intRestore
-                        returnVoter.SetPeriodStart(1, intRestore, PeriodKind.再転入回復日指定, True)
-                        returnVoter.SetPeriodEnd(1, Integer.MaxValue, PeriodKind.再転入回復日指定, True)
+                        returnVoter.SetPeriodStart(InfoVoterState.INDEX_ADD, intRestore, PeriodKind.再転入回復日指定, True)
+                        returnVoter.SetPeriodEnd(InfoVoterState.INDEX_ADD, Integer.MaxValue, PeriodKind.再転入回復日指定, True)
                     End If
                 End If
 
@@ -3298,7 +3298,7 @@ Public Class FormBasisAcceptBase
                         isAttribute = returnVoter.CodeAttribute.Equals(VOTE_ENABLED_選挙人属性2)
                     End If
                     If Not isAttribute Then
-                        returnVoter.SetDisenabled(0, PeriodKind.属性不一致, "受付不能な選挙人属性")
+                        returnVoter.SetDisenabled(InfoVoterState.INDEX_NORMAL, PeriodKind.属性不一致, "受付不能な選挙人属性")
                     End If
                 End If
 
