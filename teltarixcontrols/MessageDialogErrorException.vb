@@ -36,9 +36,7 @@ Public MustInherit Class MessageDialogErrorException
 
     Public ReadOnly Property SqlString() As String
         Get
-            Dim tmp As String
-            tmp = mSqlString
-            Return tmp
+            Return mSqlString
         End Get
     End Property
 End Class

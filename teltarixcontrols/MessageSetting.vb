@@ -40,7 +40,7 @@ Public Class MessageSetting
     ''' EditLevel, so a message at this level is listed only for a user whose level is
     ''' Integer.MaxValue.
     ''' </summary>
-    Private Const EDIT_LOCK_LEVEL As Integer = 2147483647
+    Private Const EDIT_LOCK_LEVEL As Integer = Integer.MaxValue
     ''' <summary>
     ''' Last error from the settings or master queries, and the last SQL run; both are reset at the
     ''' start of CreateData.
@@ -329,7 +329,7 @@ Public Class MessageSetting
         ' from 2000, print from 3000, other from 4000. Every MessageID must lie in its category's
         ' block; an ID placed in another block falls through to the defaults in this and every
         ' other per-ID lookup.
-        If (intID >= 0) And (intID < ID_MIN_SEARCH) Then
+        If (intID >= ID_MIN_PERSON) And (intID < ID_MIN_SEARCH) Then
             Select Case intID
                 Case MessageID.PERSONINFメモ : Return MessageShowKind.BOX_OK
                 Case MessageID.PERSONINF受付済 : Return MessageShowKind.BOX_OK
@@ -518,7 +518,7 @@ Public Class MessageSetting
     ''' an empty string, which produces no dialog.
     ''' </summary>
     Private Function getDefaultText(ByRef intID As MessageID) As String
-        If (intID >= 0) And (intID < ID_MIN_SEARCH) Then
+        If (intID >= ID_MIN_PERSON) And (intID < ID_MIN_SEARCH) Then
             Select Case intID
                 Case MessageID.PERSONINFメモ : Return String.Empty
                 Case MessageID.PERSONINF受付済 : Return "該当の有権者は、既に以下の受付が済んでいます。"
@@ -776,21 +776,21 @@ Public Class MessageSetting
     ''' locked.
     ''' </summary>
     Private Function getEditableLevel(ByRef intID As MessageID) As Integer
-        If (intID >= 0) And (intID < ID_MIN_SEARCH) Then
+        If (intID >= ID_MIN_PERSON) And (intID < ID_MIN_SEARCH) Then
             Select Case intID
-                Case MessageID.PERSONINFメモ : Return 90
-                Case MessageID.PERSONINF受付済 : Return 90
+                Case MessageID.PERSONINFメモ : Return UserAccount.LEVEL_MASTER
+                Case MessageID.PERSONINF受付済 : Return UserAccount.LEVEL_MASTER
                 ' This ID has an empty Case, so it gets EDIT_LOCK_LEVEL, not 90.
                 Case MessageID.PERSONINF新住所地未登録
-                Case MessageID.PERSONINF再転入回復日あり : Return 90
-                Case MessageID.PERSONINF書類呈示引続居住証明 : Return 90
-                Case MessageID.PERSONINF書類呈示船員南極 : Return 90
-                Case MessageID.PERSONINF書類呈示船員南極不在一括 : Return 90
+                Case MessageID.PERSONINF再転入回復日あり : Return UserAccount.LEVEL_MASTER
+                Case MessageID.PERSONINF書類呈示引続居住証明 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.PERSONINF書類呈示船員南極 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.PERSONINF書類呈示船員南極不在一括 : Return UserAccount.LEVEL_MASTER
                 ' Empty Cases: 属性不一致交付 and 属性不一致受理一般 end up locked, while 受理船員 and 受理南極 get 90.
                 Case MessageID.PERSONINF属性不一致交付
                 Case MessageID.PERSONINF属性不一致受理一般
-                Case MessageID.PERSONINF属性不一致受理船員 : Return 90
-                Case MessageID.PERSONINF属性不一致受理南極 : Return 90
+                Case MessageID.PERSONINF属性不一致受理船員 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.PERSONINF属性不一致受理南極 : Return UserAccount.LEVEL_MASTER
             End Select
         End If
         If (intID >= ID_MIN_SEARCH) And (intID < ID_MIN_ACCEPT) Then
@@ -807,29 +807,29 @@ Public Class MessageSetting
                 Case MessageID.SEARCHINF名簿番号入力抜け : Return EDIT_LOCK_LEVEL
                 Case MessageID.SEARCHINF入力不可項目入力済み : Return EDIT_LOCK_LEVEL
                 Case MessageID.SEARCHINF抽出件数過多 : Return EDIT_LOCK_LEVEL
-                Case MessageID.SEARCHINF抽出なし : Return 90
-                Case MessageID.SEARCHINF抽出なしバーコード : Return 90
+                Case MessageID.SEARCHINF抽出なし : Return UserAccount.LEVEL_MASTER
+                Case MessageID.SEARCHINF抽出なしバーコード : Return UserAccount.LEVEL_MASTER
                 Case MessageID.SEARCHINF抽出なし単身世帯 : Return EDIT_LOCK_LEVEL
-                Case MessageID.SEARCHINF受付可能選挙なし : Return 90
+                Case MessageID.SEARCHINF受付可能選挙なし : Return UserAccount.LEVEL_MASTER
                 Case MessageID.SEARCHINF受付可能選挙なし交付 : Return EDIT_LOCK_LEVEL
                 Case MessageID.SEARCHINF受付可能選挙なし受理 : Return EDIT_LOCK_LEVEL
                 Case MessageID.SEARCHINF受付可能選挙なし受理南極 : Return EDIT_LOCK_LEVEL
                 Case MessageID.SEARCHINF受付可能選挙なし受理船員 : Return EDIT_LOCK_LEVEL
                 Case MessageID.SEARCHINF受付可能選挙なし返票 : Return EDIT_LOCK_LEVEL
-                Case MessageID.SEARCHINF受付場所受付不可開票区 : Return 90
-                Case MessageID.SEARCHINF端末受付不可管轄区 : Return 90
-                Case MessageID.SEARCHINF端末受付不可エリア : Return 90
+                Case MessageID.SEARCHINF受付場所受付不可開票区 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.SEARCHINF端末受付不可管轄区 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.SEARCHINF端末受付不可エリア : Return UserAccount.LEVEL_MASTER
                 Case MessageID.SEARCHINF期日前対象者 : Return EDIT_LOCK_LEVEL
-                Case MessageID.SEARCHQUS期日前対象者 : Return 90
-                Case MessageID.SEARCHINF不在者対象者 : Return 90
-                Case MessageID.SEARCHQUS不在者対象者 : Return 90
+                Case MessageID.SEARCHQUS期日前対象者 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.SEARCHINF不在者対象者 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.SEARCHQUS不在者対象者 : Return UserAccount.LEVEL_MASTER
             End Select
         End If
         If (intID >= ID_MIN_ACCEPT) And (intID < ID_MIN_PRINT) Then
             Select Case intID
-                Case MessageID.ACCEPTINF受付完了期日前 : Return 90
+                Case MessageID.ACCEPTINF受付完了期日前 : Return UserAccount.LEVEL_MASTER
                 Case MessageID.ACCEPTINF受付完了期日前返票 : Return EDIT_LOCK_LEVEL
-                Case MessageID.ACCEPTINF受付完了当日 : Return 90
+                Case MessageID.ACCEPTINF受付完了当日 : Return UserAccount.LEVEL_MASTER
                 Case MessageID.ACCEPTINF受付完了当日返票 : Return EDIT_LOCK_LEVEL
                 Case MessageID.ACCEPTINF受付完了不在直接 : Return EDIT_LOCK_LEVEL
                 Case MessageID.ACCEPTINF受付完了交付 : Return EDIT_LOCK_LEVEL
@@ -936,16 +936,16 @@ Public Class MessageSetting
         End If
         If (intID >= ID_MIN_OTHER) And (intID < (ID_MIN_OTHER + ID_STEP)) Then
             Select Case intID
-                Case MessageID.OTHERQUS画面消去確認F3 : Return 90
-                Case MessageID.OTHERQUS画面消去確認F4 : Return 90
-                Case MessageID.OTHERQUS画面消去確認ESC : Return 90
+                Case MessageID.OTHERQUS画面消去確認F3 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.OTHERQUS画面消去確認F4 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.OTHERQUS画面消去確認ESC : Return UserAccount.LEVEL_MASTER
                 ' Of the "other" messages, only the three screen-clear confirmations and the two
                 ' barcode messages get 90; every empty Case here ends locked.
                 Case MessageID.OTHERQUS編集破棄
                 Case MessageID.OTHERQUS編集破棄施設選択実施
                 Case MessageID.OTHERQUS編集破棄画面終了
-                Case MessageID.OTHERINFバーコード読取受付 : Return 90
-                Case MessageID.OTHERQUSバーコード検索による破棄確認 : Return 90
+                Case MessageID.OTHERINFバーコード読取受付 : Return UserAccount.LEVEL_MASTER
+                Case MessageID.OTHERQUSバーコード検索による破棄確認 : Return UserAccount.LEVEL_MASTER
                 Case MessageID.OTHERQUS選挙人指定追加
                 Case MessageID.OTHERQUS選挙人指定解除
                 Case MessageID.OTHERINF選挙人交付済なし
@@ -1990,13 +1990,13 @@ Public Class MessageSetting
         Dim objMessage As MessageValue
         Dim result As Boolean
         Dim strMsg As String
-        Dim BackColor, ForeColor As Color
+        Dim FlashColor1, FlashColor2 As Color
         Dim BoxBackColor As Integer
-        Dim BoxRGB, BoxTitle As String
+        Dim FlashScript, BoxTitle As String
         Dim BackFlashCount As Byte
         Dim BackFlashTime As Short
         Dim IsAlertRed As Boolean
-        Dim BackRGB1, BackRGB2, SndBeep As String
+        Dim SndPlay, SndCreate, SndBeep As String
         objMessage = getFromID(intID)
         ' An ID missing from mMessages (before CreateData, or after Dispose) is treated as
         ' "proceed": the stack is dropped and True is returned without any script.
@@ -2050,7 +2050,7 @@ Public Class MessageSetting
         StackClear()
         IsAlertRed = False
         Const FrmOwner_TypeName As String = "Accept"
-        BoxRGB = String.Empty
+        FlashScript = String.Empty
         Dim HtmlBackRGB As String = String.Empty
         Select Case objMessage.ShowKind
             Case MessageShowKind.STATUSBAR
@@ -2108,67 +2108,67 @@ Public Class MessageSetting
         ' BoxBackColor is always the fixed default here; it is read only by the jWarn branch
         ' below.
         BoxBackColor = DEFAULT_RRGGBB_COLOR
-        ' BackColor and ForeColor below hold the two flicker colours, not the dialog colours.
+        ' FlashColor1 and FlashColor2 below hold the two flicker colours, not the dialog colours.
         BackFlashCount = objMessage.BackFlashCount
         BackFlashTime = objMessage.BackFlashTime
-        BackColor = Color.Empty
-        ForeColor = Color.Empty
+        FlashColor1 = Color.Empty
+        FlashColor2 = Color.Empty
         ' Flicker is enabled when either the repeat count or the interval is positive. A zero
         ' count with a positive interval still emits the flicker call with 'reps': 0.
         If (BackFlashCount > 0) OrElse _
             (BackFlashTime > 0) Then
-            BackColor = Color.FromArgb(-16777216 + objMessage.BackFlashColor1)
-            ForeColor = Color.FromArgb(-16777216 + objMessage.BackFlashColor2)
+            FlashColor1 = Color.FromArgb(-16777216 + objMessage.BackFlashColor1)
+            FlashColor2 = Color.FromArgb(-16777216 + objMessage.BackFlashColor2)
             ' Example: count 3, interval 150, colours &HFF0000 and &HFFFFFF give
             ' "$('#document').flicker({'reps': 3,'pause': 150,'delay': 300,'color1':
             ' '#FF0000','color2': '#FFFFFF'});". The delay is always twice the pause, and X2
             ' formatting produces upper-case hex.
-            BoxRGB = "$('#document').flicker("
-            BoxRGB = BoxRGB & "{'reps': " & CStr(objMessage.BackFlashCount) & ""
-            BoxRGB = BoxRGB & ",'pause': " & CStr(objMessage.BackFlashTime) & ""
-            BoxRGB = BoxRGB & ",'delay': " & CStr(objMessage.BackFlashTime * 2) & ""
-            BoxRGB = BoxRGB & ",'color1': '" & _
-                String.Format("#{0:X2}{1:X2}{2:X2}", BackColor.R, BackColor.G, BackColor.B) & "'"
-            BoxRGB = BoxRGB & ",'color2': '" & _
-                String.Format("#{0:X2}{1:X2}{2:X2}", ForeColor.R, ForeColor.G, ForeColor.B) & "'});"
+            FlashScript = "$('#document').flicker("
+            FlashScript = FlashScript & "{'reps': " & CStr(objMessage.BackFlashCount) & ""
+            FlashScript = FlashScript & ",'pause': " & CStr(objMessage.BackFlashTime) & ""
+            FlashScript = FlashScript & ",'delay': " & CStr(objMessage.BackFlashTime * 2) & ""
+            FlashScript = FlashScript & ",'color1': '" & _
+                String.Format("#{0:X2}{1:X2}{2:X2}", FlashColor1.R, FlashColor1.G, FlashColor1.B) & "'"
+            FlashScript = FlashScript & ",'color2': '" & _
+                String.Format("#{0:X2}{1:X2}{2:X2}", FlashColor2.R, FlashColor2.G, FlashColor2.B) & "'});"
         End If
-        BackRGB2 = String.Empty
-        BackRGB1 = String.Empty
-        ' BackRGB2 creates the audio element and BackRGB1 plays it; a sound is emitted only when
+        SndCreate = String.Empty
+        SndPlay = String.Empty
+        ' SndCreate creates the audio element and SndPlay plays it; a sound is emitted only when
         ' both are set. SYSTEM_QUESTION and any kind not listed produce no sound.
         Select Case objMessage.SoundKind
             Case SoundKind.CONSOLE_BEEP
-                BackRGB2 = "var audioPcBeep = document.createElement('audio');"
-                BackRGB2 = BackRGB2 & "audioPcBeep.setAttribute('src', 'sound/pcBeep.mp3');"
-                BackRGB1 = "audioPcBeep.play();"
+                SndCreate = "var audioPcBeep = document.createElement('audio');"
+                SndCreate = SndCreate & "audioPcBeep.setAttribute('src', 'sound/pcBeep.mp3');"
+                SndPlay = "audioPcBeep.play();"
             Case SoundKind.SYSTEM_BEEP
-                BackRGB2 = "var audioBeep = document.createElement('audio');"
-                BackRGB2 = BackRGB2 & "audioBeep.setAttribute('src', 'sound/beep.mp3');"
-                BackRGB1 = "audioBeep.play();"
+                SndCreate = "var audioBeep = document.createElement('audio');"
+                SndCreate = SndCreate & "audioBeep.setAttribute('src', 'sound/beep.mp3');"
+                SndPlay = "audioBeep.play();"
             Case SoundKind.SYSTEM_EXCLAMATION
-                BackRGB2 = "var audioAlert = document.createElement('audio');"
-                BackRGB2 = BackRGB2 & "audioAlert.setAttribute('src', 'sound/exclamation.mp3');"
-                BackRGB1 = "audioAlert.play();"
+                SndCreate = "var audioAlert = document.createElement('audio');"
+                SndCreate = SndCreate & "audioAlert.setAttribute('src', 'sound/exclamation.mp3');"
+                SndPlay = "audioAlert.play();"
             Case SoundKind.SYSTEM_ASTERISK
-                BackRGB2 = "var audioInfo = document.createElement('audio');"
-                BackRGB2 = BackRGB2 & "audioInfo.setAttribute('src', 'sound/asterisk.mp3');"
-                BackRGB1 = "audioInfo.play();"
+                SndCreate = "var audioInfo = document.createElement('audio');"
+                SndCreate = SndCreate & "audioInfo.setAttribute('src', 'sound/asterisk.mp3');"
+                SndPlay = "audioInfo.play();"
             Case SoundKind.SYSTEM_QUESTION
             Case SoundKind.SYSTEM_HAND
-                BackRGB2 = "var audioError = document.createElement('audio');"
-                BackRGB2 = BackRGB2 & "audioError.setAttribute('src', 'sound/hand.mp3');"
-                BackRGB1 = "audioError.play();"
+                SndCreate = "var audioError = document.createElement('audio');"
+                SndCreate = SndCreate & "audioError.setAttribute('src', 'sound/hand.mp3');"
+                SndPlay = "audioError.play();"
             Case SoundKind.CUSTOM
-                BackRGB2 = "var audioCustom = document.createElement('audio');"
+                SndCreate = "var audioCustom = document.createElement('audio');"
                 ' String.Equals is an exact, case-sensitive comparison. Only that one stock
                 ' Windows path is mapped to the bundled chimes.mp3; any other location is passed
                 ' to the browser as the audio src, encoded for a JavaScript string.
                 If objMessage.SoundLocation.Equals("C:\Windows\Media\chimes.wav") Then
-                    BackRGB2 = BackRGB2 & "audioCustom.setAttribute('src', 'sound/chimes.mp3');"
+                    SndCreate = SndCreate & "audioCustom.setAttribute('src', 'sound/chimes.mp3');"
                 Else
-                    BackRGB2 = BackRGB2 & "audioCustom.setAttribute('src', '" & HttpUtility.JavaScriptStringEncode(objMessage.SoundLocation) & "');"
+                    SndCreate = SndCreate & "audioCustom.setAttribute('src', '" & HttpUtility.JavaScriptStringEncode(objMessage.SoundLocation) & "');"
                 End If
-                BackRGB1 = "audioCustom.play();"
+                SndPlay = "audioCustom.play();"
         End Select
         SndBeep = String.Empty
         ' frmOwner.Page must be non-null. An empty page title falls back to the fixed system
@@ -2189,15 +2189,15 @@ Public Class MessageSetting
             BoxTitle = HttpUtility.JavaScriptStringEncode(BoxTitle)
 
             'sound
-            If (BackRGB2.Length > 0 AndAlso BackRGB1.Length > 0) Then
+            If (SndCreate.Length > 0 AndAlso SndPlay.Length > 0) Then
                 ' The script order is sound, then flicker, then the dialog, so the sound and flash
                 ' start as the dialog opens.
-                strAlert = BackRGB2 & BackRGB1
+                strAlert = SndCreate & SndPlay
             End If
 
             'flash
-            If (BoxRGB.Length > 0) Then
-                strAlert = strAlert & BoxRGB
+            If (FlashScript.Length > 0) Then
+                strAlert = strAlert & FlashScript
             End If
 
             'message

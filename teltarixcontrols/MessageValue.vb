@@ -36,13 +36,13 @@ Public Class MessageValue
     ''' The default icon and default sound are not passed in. They are derived from the default show
     ''' kind. Colours start at Integer.MinValue, which means no colour is set.
     ''' </summary>
-    Public Sub New(ByRef intID As MessageID, ByRef intKind As MessageTypeCustomKind, ByRef strName As String, ByRef strDefaultText As String, ByRef intDefaultShowKind As MessageShowKind, ByRef strExplanation As String, ByRef strEditLevel As Integer, ByRef isEditShowKind As Boolean, ByRef isEditText As Boolean, ByRef isEditIcon As Boolean, ByRef isEditFlash As Boolean, ByRef isEditSound As Boolean, ByRef isEditBox As Boolean, ByRef isAlert As Boolean)
+    Public Sub New(ByRef intID As MessageID, ByRef intKind As MessageTypeCustomKind, ByRef strName As String, ByRef strDefaultText As String, ByRef intDefaultShowKind As MessageShowKind, ByRef strExplanation As String, ByRef intEditLevel As Integer, ByRef isEditShowKind As Boolean, ByRef isEditText As Boolean, ByRef isEditIcon As Boolean, ByRef isEditFlash As Boolean, ByRef isEditSound As Boolean, ByRef isEditBox As Boolean, ByRef isAlert As Boolean)
 
         Me.mID = intID
         Me.mKind = intKind
         Me.mName = strName
         Me.mExplanation = strExplanation
-        Me.mEditLevel = strEditLevel
+        Me.mEditLevel = intEditLevel
         Me.mIsEditShowKind = isEditShowKind
         Me.mIsEditText = isEditText
         Me.mIsEditIcon = isEditIcon

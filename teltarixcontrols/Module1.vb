@@ -48,14 +48,12 @@ Public Module Module1
     ''' </summary>
     Public Function keylike(ByVal fid As String, ByVal Key As String) As String
         Dim strSQL As String
-        Dim str As String
 
         ' Builds a prefix search as a range. Key "AB" gives fid>='AB' AND fid<='AB' & Chr(255),
         ' which covers values starting with AB as long as Chr(255) sorts after the characters that
         ' follow the prefix. Quotes in Key are doubled.
-        str = fid & ">='" & Replace(Key, "'", "''") & "'" & _
+        strSQL = fid & ">='" & Replace(Key, "'", "''") & "'" & _
             " AND " & fid & "<='" & Replace(Key, "'", "''") & Chr(255) & "'"
-        strSQL = str
 
         Return strSQL
     End Function
@@ -1021,9 +1019,7 @@ Public Module Module1
                     austr = "???????????????????" & strErrNo
             End Select
 
-            Dim msg As String
-            msg = austr
-            Return msg
+            Return austr
 
         End If
 
@@ -1045,7 +1041,7 @@ Public Module Module1
         End If
 
         Dim SYY As Long
-        Dim SMM As Long
+        Dim KYY As Long
         Dim BMM As String
         Dim KMM As String
         Dim bflag As Boolean
@@ -1063,19 +1059,19 @@ Public Module Module1
         c_smmdd = CType(tmpDate, Date).ToString("yyyyMMdd")
         c_kmmdd = CType(Kdate, Date).AddDays(1).ToString("yyyyMMdd")
         SYY = 0
-        SMM = 0
+        KYY = 0
 
         c_ssyy = c_smmdd.Substring(0, 4)
         c_ksyy = c_kmmdd.Substring(0, 4)
 
         bflag = Integer.TryParse(c_ssyy, SYY)
-        kflag = Integer.TryParse(c_ksyy, SMM)
+        kflag = Integer.TryParse(c_ksyy, KYY)
 
         If Not bflag Or Not kflag Then
             Exit Function
         End If
 
-        gAge = SMM - SYY
+        gAge = KYY - SYY
         BMM = c_smmdd.Substring(4, 4)
         KMM = c_kmmdd.Substring(4, 4)
 
@@ -1100,7 +1096,7 @@ Public Module Module1
         End If
 
         Dim SYY As Long
-        Dim SMM As Long
+        Dim KYY As Long
         Dim BMM As String
         Dim KMM As String
         Dim bflag As Boolean
@@ -1116,19 +1112,19 @@ Public Module Module1
         c_smmdd = CType(tmpDate, Date).ToString("yyyyMMdd")
         c_kmmdd = CType(Kdate, Date).AddDays(1).ToString("yyyyMMdd")
         SYY = 0
-        SMM = 0
+        KYY = 0
 
         c_ssyy = c_smmdd.Substring(0, 4)
         c_ksyy = c_kmmdd.Substring(0, 4)
 
         bflag = Integer.TryParse(c_ssyy, SYY)
-        kflag = Integer.TryParse(c_ksyy, SMM)
+        kflag = Integer.TryParse(c_ksyy, KYY)
 
         If Not bflag Or Not kflag Then
             Exit Function
         End If
 
-        gAge2 = SMM - SYY
+        gAge2 = KYY - SYY
         BMM = c_smmdd.Substring(4, 4)
         KMM = c_kmmdd.Substring(4, 4)
 
@@ -1187,10 +1183,10 @@ Public Module Module1
     ''' 時刻の取得
     ''' </summary>
     Public Function PrintTime(Optional ByVal opt As Short = 0) As String
-        Dim zero As Short
-        Dim math As Object = AppGlobal.Format.ToGG(DateString, "yyyy.mm.dd")
+        Dim eraYear As Short
+        Dim todayText As Object = AppGlobal.Format.ToGG(DateString, "yyyy.mm.dd")
 
-        zero = Val(Left(math, 4)) - 1988
+        eraYear = Val(Left(todayText, 4)) - 1988
         ' opt 0 gives the era date in PrtDateFormat followed by the time. Any other value gives
         ' the date alone in the fixed "ggg yy年 MM月 dd日" form.
         Select Case opt
@@ -1211,16 +1207,16 @@ Public Module Module1
         ' every element is read even for unused segments.
         Dim bdata(7) As String
         Dim I As Integer
-        Dim buf As Short
-        Dim str As String
+        Dim setCount As Short
+        Dim strBarCode As String
         Dim cnt As Integer
 
         For I = 0 To bdata.GetUpperBound(0)
             bdata(I) = ""
         Next
 
-        buf = 0
-        str = ""
+        setCount = 0
+        strBarCode = ""
 
         ' If GetBarInf has not filled B_cd, every position is 0 and the result is "".
         If B_cd.tk_no <> 0 And Trim(strData(0)) <> "" Then
@@ -1228,35 +1224,35 @@ Public Module Module1
             ' keep all their digits, and text goes through Val, so non-numeric input becomes
             ' zeros. If two segments share a position, the later one wins.
             bdata(B_cd.tk_no - 1) = Format(Val(strData(0)), StrDup(B_cd.tk, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.bo_no <> 0 And Trim(strData(1)) <> "" Then
             bdata(B_cd.bo_no - 1) = Format(Val(strData(1)), StrDup(B_cd.bo, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.pj_no <> 0 And Trim(strData(2)) <> "" Then
             bdata(B_cd.pj_no - 1) = Format(Val(strData(2)), StrDup(B_cd.pj, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.gy_no <> 0 And Trim(strData(3)) <> "" Then
             bdata(B_cd.gy_no - 1) = Format(Val(strData(3)), StrDup(B_cd.gy, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.sx_no <> 0 And Trim(strData(4)) <> "" Then
             bdata(B_cd.sx_no - 1) = Format(Val(strData(4)), StrDup(B_cd.sx, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.ex_no <> 0 And Trim(strData(5)) <> "" Then
             bdata(B_cd.ex_no - 1) = Format(Val(strData(5)), StrDup(B_cd.ex, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.kj_no <> 0 And Trim(strData(6)) <> "" Then
             bdata(B_cd.kj_no - 1) = Format(Val(strData(6)), StrDup(B_cd.kj, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
         If B_cd.mb_no <> 0 And Trim(strData(7)) <> "" Then
             bdata(B_cd.mb_no - 1) = Format(Val(strData(7)), StrDup(B_cd.mb, "0"))
-            buf = buf + 1
+            setCount = setCount + 1
         End If
 
 
@@ -1267,17 +1263,17 @@ Public Module Module1
             If pHyFlg = True Then
                 If cnt > 0 Then
                     If (Trim(bdata(cnt))) <> "" Then
-                        str = str & "-" & (bdata(cnt))
+                        strBarCode = strBarCode & "-" & (bdata(cnt))
                     End If
                 Else
-                    str = str & (bdata(cnt))
+                    strBarCode = strBarCode & (bdata(cnt))
                 End If
             Else
-                str = str & (bdata(cnt))
+                strBarCode = strBarCode & (bdata(cnt))
             End If
         Next
 
-        Return str
+        Return strBarCode
     End Function
 
     ''' <summary>
