@@ -105,7 +105,7 @@ Public Class Database
     ''' <summary>
     ''' 主従どちらに接続中か
     ''' </summary>
-    Private mMainSub As Integer = 0
+    Private mMainSub As Integer = DB_MAIN
 
 #End Region
 
@@ -259,7 +259,7 @@ Public Class Database
         Select Case enmKind
             Case DatabaseKind.SqlServer
                 ' Destroying the connection also resets the server selection to main.
-                mMainSub = 0
+                mMainSub = DB_MAIN
                 Call mSql.DestroyConnection()
         End Select
 
@@ -667,9 +667,9 @@ Public Class Database
 
         ' The kind is derived only from the ClientSqlServer connection string entry. The DbKind
         ' app setting, which IsSetting reads, is not consulted here.
-        Dim strKind As String = ConfigurationManager.ConnectionStrings(Database.KEY_CONNECT_SQL).ConnectionString
+        Dim strConnectionString As String = ConfigurationManager.ConnectionStrings(Database.KEY_CONNECT_SQL).ConnectionString
 
-        If strKind IsNot Nothing Then
+        If strConnectionString IsNot Nothing Then
             Return DatabaseKind.SqlServer
         Else
             Return DatabaseKind.None
@@ -1001,7 +1001,7 @@ Public Class Database
         If enmKind = DatabaseKind.SqlServer AndAlso Me.mSql.Connetion IsNot Nothing Then
             ' ConnectionState.Closed is 0, so every other state counts as opened. That includes
             ' Connecting, Executing, Fetching and Broken.
-            Return Me.mSql.Connetion.State > 0
+            Return Me.mSql.Connetion.State > ConnectionState.Closed
         Else
             Return False
         End If
@@ -1126,7 +1126,7 @@ Public Class Database
                                        ByRef bolLoginWindows As Boolean, _
                                        ByRef strUser As String, _
                                        ByRef strPassword As String, _
-                                       Optional ByVal intMainSub As Integer = 0)
+                                       Optional ByVal intMainSub As Integer = DB_MAIN)
 
         ' Same key rule as GetConnectionStringSql. The default 0 saves the main server's entry.
         Dim connStr As String = KEY_CONNECT_SQL
@@ -1290,7 +1290,6 @@ Public Class Database
         Dim result As Boolean = False
         Dim pingSender As New System.Net.NetworkInformation.Ping
         Dim pingReply As System.Net.NetworkInformation.PingReply = Nothing
-        Dim aryMsg As String = ""
         Try
             ' The timeout is 3000 ms. Any exception is handed back through pEx with the result
             ' False. pEx is left untouched when no exception occurs.

@@ -283,7 +283,7 @@ Public Class FormBasisAccept
             Try
                 AppGlobal.DB.OpenConnection(False)
             Catch excErr As MessageDialogErrorException
-                If (Not intErrTry < 3) Then
+                If (Not intErrTry < Database.UPDATE_RETRY_COUNT) Then
                     If (Not isExistsVoteInfo) Then
                         Me.ShowErrorBox(AppGlobal.User, "指定された選挙の投票状態が変更されている可能性があります。↓再検索を行って状態を確認してください。", excErr, strSQLVoteInfo)
                     Else
@@ -296,7 +296,7 @@ Public Class FormBasisAccept
                     Return False
                 End If
 
-                Threading.Thread.Sleep(500)
+                Threading.Thread.Sleep(Database.UPDATE_RETRY_SLEEP)
                 intErrTry = intErrTry + 1
                 Continue Do
             End Try
@@ -335,17 +335,17 @@ Public Class FormBasisAccept
                 If (DataVoteInfo.Rows.Count > 0) Then
                     ' An index listed in intCancelIndex forces the INSERT path even when a live
                     ' row exists, because _voteInfos is then empty.
-                    Dim dblCancel As Boolean = intCancelIndex IsNot Nothing
-                    If dblCancel Then
-                        dblCancel = False
+                    Dim bolCancel As Boolean = intCancelIndex IsNot Nothing
+                    If bolCancel Then
+                        bolCancel = False
                         For intLoopSQL = 0 To intCancelIndex.Count - 1
                             If intIndex = CInt(intCancelIndex.Item(intLoopSQL)) Then
-                                dblCancel = True
+                                bolCancel = True
                                 Exit For
                             End If
                         Next
                     End If
-                    If dblCancel Then
+                    If bolCancel Then
                         _voteInfos = New DataRow() {}
                     Else
                         _voteInfos = DataVoteInfo.Select("[選挙ID]=" & intElecID.ToString() & " AND [取消日時] IS NULL")
@@ -606,11 +606,11 @@ Public Class FormBasisAccept
     Protected Function CheckReachAge(ByRef intIndexList As ArrayList,
                                          ByRef datAcceptDay As Date, ByRef isReachAge As Boolean) As Boolean
         Dim intDay As Integer = DateToInteger(datAcceptDay)
-        Dim dblNot As Boolean = (Not isReachAge)
+        Dim bolNotReachAge As Boolean = (Not isReachAge)
 
         If (intIndexList Is Nothing) Then
             For intLoop As Integer = 0 To ElectionState.Length - 1
-                If (ElectionState(intLoop).IsDateReachAge(intDay) = dblNot) Then
+                If (ElectionState(intLoop).IsDateReachAge(intDay) = bolNotReachAge) Then
                     Return False
                 End If
             Next
@@ -621,7 +621,7 @@ Public Class FormBasisAccept
                 intIndex = CInt(intIndexList.Item(intLoop))
                 If (Not (intIndex < 0 Or intIndex >= ElectionState.Length)) Then
 
-                    If (ElectionState(intIndex).IsDateReachAge(intDay) = dblNot) Then
+                    If (ElectionState(intIndex).IsDateReachAge(intDay) = bolNotReachAge) Then
                         Return False
                     End If
                 End If
@@ -1021,11 +1021,11 @@ Public Class FormBasisAccept
         End If
 
         '日付
-        Dim _dblFindDate As Boolean = (strSqlValue.Length > 1 AndAlso
+        Dim _bolFindDate As Boolean = (strSqlValue.Length > 1 AndAlso
                                         chrFirst = "#" AndAlso chrLast = "#")
         ' Jet date literals are wrapped in "#". An unparseable date falls through to the integer
         ' and raw-text cases.
-        If (_dblFindDate) Then
+        If (_bolFindDate) Then
             Dim datValue As Date = Nothing
             If (AppGlobal.Format.TryParseDate(strSqlValue.Substring(1, strSqlValue.Length - 2), datValue)) Then
                 objValues.Add(datValue)
@@ -1525,30 +1525,30 @@ Public Class FormBasisAccept
         Dim strWayCode As String = strInputCode
         If (strWayCode Is Nothing) Then strWayCode = String.Empty
 
-        Dim _blnHasDigit As Boolean
+        Dim _blnHasValue As Boolean
         If (strWayCode.Length > 0 And AppGlobal.System.AcceptNeedDeputy) Then
             If (Me.AcceptGetDeputy(Me, strWayCode, Not AppGlobal.System.AcceptNeedDeputy)) Then
 
                 If (AppGlobal.System.AcceptNeedDeputy) Then
-                    _blnHasDigit = Not DeputyCode Is Nothing
-                    If (_blnHasDigit) Then _blnHasDigit = DeputyCode.Length > 0
-                    If (Not _blnHasDigit) Then
+                    _blnHasValue = Not DeputyCode Is Nothing
+                    If (_blnHasValue) Then _blnHasValue = DeputyCode.Length > 0
+                    If (Not _blnHasValue) Then
                         AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF項目未指定, "代理事由")
                         Return False
                     End If
 
-                    _blnHasDigit = False
+                    _blnHasValue = False
                     ' One non-empty helper name is enough.
                     For intLoop As Integer = 0 To DeputyName.Length - 1
                         If (Not DeputyName(intLoop) Is Nothing AndAlso
                             DeputyName(intLoop).Length > 0) Then
 
-                            _blnHasDigit = True
+                            _blnHasValue = True
                             Exit For
                         End If
                     Next
 
-                    If (Not _blnHasDigit) Then
+                    If (Not _blnHasValue) Then
                         AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF項目未指定, "代理補助者氏名")
                         Return False
                     End If

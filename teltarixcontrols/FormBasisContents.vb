@@ -266,18 +266,18 @@ Partial Public Class FormBasisContents
             Return False
         End If
 
-        Dim bolExeunt As Boolean = False
+        Dim bolHasElectionID As Boolean = False
 
         Select Case AppGlobal.System.BarcodeUseElectionID
             Case UseIDKind.ALWAYS
-                bolExeunt = True
+                bolHasElectionID = True
             Case UseIDKind.ABSENCEUSE
                 If bolAbsence = True Then
                     ' In ABSENCEUSE mode the election ID is read only at an early-voting station,
                     ' and only when the barcode is long enough to hold it. A shorter barcode is
                     ' searched without it.
                     If strBarcode.Length >= intBarcodeDigitNum + BARCODE_ELECTION_ID_FORMAT.Length Then
-                        bolExeunt = bolAbsence
+                        bolHasElectionID = bolAbsence
                     End If
                 End If
         End Select
@@ -285,7 +285,7 @@ Partial Public Class FormBasisContents
         ' Characters beyond the expected length are dropped, so trailing extras do not shift the
         ' field split.
         If strBarcode.Length > intBarcodeDigitNum Then
-            If AppGlobal.System.BarcodeUseElectionID = UseIDKind.ABSENCEUSE And bolExeunt Then
+            If AppGlobal.System.BarcodeUseElectionID = UseIDKind.ABSENCEUSE And bolHasElectionID Then
                 strBarcode = strBarcode.Substring(0, intBarcodeDigitNum + BARCODE_ELECTION_ID_FORMAT.Length)
             Else
                 strBarcode = strBarcode.Substring(0, intBarcodeDigitNum)
@@ -295,12 +295,12 @@ Partial Public Class FormBasisContents
         Dim bolResult As Boolean
 
         bolResult = False
-        Dim pstrExeunt As String = String.Empty
+        Dim pstrElectionID As String = String.Empty
 
-        If bolExeunt = True Then
+        If bolHasElectionID = True Then
             ' The election ID sits after the fields. It is cut off here before the fields are read
             ' from the front.
-            pstrExeunt = strBarcode.Substring(strBarcode.Length - Me.BARCODE_ELECTION_ID_FORMAT.Length, Me.BARCODE_ELECTION_ID_FORMAT.Length)
+            pstrElectionID = strBarcode.Substring(strBarcode.Length - Me.BARCODE_ELECTION_ID_FORMAT.Length, Me.BARCODE_ELECTION_ID_FORMAT.Length)
             strBarcode = strBarcode.Substring(0, strBarcode.Length - Me.BARCODE_ELECTION_ID_FORMAT.Length)
         End If
 
@@ -350,8 +350,8 @@ Partial Public Class FormBasisContents
         ' intElectionID stays Integer.MinValue when no ID was read or the ID is not numeric.
         intElectionID = Integer.MinValue
         If bolResult = True Then
-            If bolExeunt = True Then
-                If AppGlobal.Format.TryParseInteger(pstrExeunt, intElectionID) = False Then
+            If bolHasElectionID = True Then
+                If AppGlobal.Format.TryParseInteger(pstrElectionID, intElectionID) = False Then
                     intElectionID = Integer.MinValue
                 End If
             End If
@@ -359,7 +359,7 @@ Partial Public Class FormBasisContents
 
         '選挙IDによる名簿区分の差替
         If bolResult = True Then
-            If bolExeunt = True Then
+            If bolHasElectionID = True Then
                 ' The election's list code stands in only for a missing barcode 名簿区分 field. When
                 ' the barcode has its own, or the election is not found, nothing is added.
                 If bolIsKbn = False Then
@@ -421,8 +421,8 @@ Partial Public Class FormBasisContents
         ' to half-width katakana.
         Dim strSearchKana As String
         Dim strMsg As String
-        Dim intSearchMilbk As Integer
-        Dim dayEki As Date
+        Dim intSearchKana As Integer
+        Dim dayBirthday As Date
         Dim strTermDate As String
 
         Dim strNameKanji As String
@@ -439,28 +439,28 @@ Partial Public Class FormBasisContents
         'カナのみの検索
         '文字列を半角カナ化し、タブを消す
         strSearchKana = StrConv(txtNameKana.Text, VbStrConv.Narrow Or VbStrConv.Katakana, 0).Replace(vbTab, vbNullChar).Trim
-        intSearchMilbk = 0
+        intSearchKana = 0
         If strSearchKana.Length > 0 Then
             ' A '?' at both ends gives mode -1, a leading '?' gives mode 1, and a trailing or
             ' absent '?' gives mode 0. The markers are removed, and a lone "?" or "??" is dropped.
             ' The mode is passed to GetSqlOutWild.
             If strSearchKana.Chars(0) = "?"c And strSearchKana.Chars(strSearchKana.Length - 1) = "?"c Then
                 If strSearchKana.Length > 2 Then
-                    intSearchMilbk = -1
+                    intSearchKana = -1
                     strSearchKana = strSearchKana.Substring(1, strSearchKana.Length - 2)
                 Else
                     strSearchKana = String.Empty
                 End If
             ElseIf strSearchKana.Chars(0) = "?"c Then
                 If strSearchKana.Length > 1 Then
-                    intSearchMilbk = 1
+                    intSearchKana = 1
                     strSearchKana = strSearchKana.Substring(1, strSearchKana.Length - 1)
                 Else
                     strSearchKana = String.Empty
                 End If
             ElseIf strSearchKana.Chars(strSearchKana.Length - 1) = "?"c Then
                 If strSearchKana.Length > 1 Then
-                    intSearchMilbk = 0
+                    intSearchKana = 0
                     strSearchKana = strSearchKana.Substring(0, strSearchKana.Length - 1)
                 Else
                     strSearchKana = String.Empty
@@ -508,11 +508,11 @@ Partial Public Class FormBasisContents
             Return True
         Else
             '日付チェック
-            dayEki = Date.MinValue
+            dayBirthday = Date.MinValue
             ' The birthday is checked before any condition is built, so invalid input leaves the
             ' caller's where and order unchanged and returns focus to the field.
             If strTermDate.Length > 0 AndAlso _
-               AppGlobal.Format.TryParseDate(strTermDate, dayEki) = False Then
+               AppGlobal.Format.TryParseDate(strTermDate, dayBirthday) = False Then
                 '生年月日入力不正
                 AppGlobal.Msg.Show((frmOwner), MessageID.SEARCHINF日付不正, "生年月日")
                 AppGlobal.Msg.mMsgScript = AppGlobal.Msg.SetAcceptAlertScript(String.Empty, AppGlobal.Msg.mMsgScript, "$('#txtBirthday').focus();")
@@ -540,7 +540,7 @@ Partial Public Class FormBasisContents
                         pstrSqlWhere += " AND "
                         pstrSqlOrder += ","
                     End If
-                    pstrSqlWhere += "d.[カナ氏名] LIKE " & GetSqlOutWild(strSearchKana, intSearchMilbk)
+                    pstrSqlWhere += "d.[カナ氏名] LIKE " & GetSqlOutWild(strSearchKana, intSearchKana)
                     ' The register-position order is put first only when no order existed yet.
                     ' Birthday and gender conditions never add it.
                     If pstrSqlOrder.Length = 0 Then
@@ -562,13 +562,13 @@ Partial Public Class FormBasisContents
                 pstrSqlOrder += "d.[漢字氏名]ASC"
             End If
 
-            If dayEki <> Date.MinValue Then
+            If dayBirthday <> Date.MinValue Then
                 If pstrSqlWhere.Length > 0 Then
                     pstrSqlWhere += " AND "
                     pstrSqlOrder += ","
                 End If
                 ' GetSqlBirthdayWild receives the typed text as well as the parsed date.
-                pstrSqlWhere += GetSqlBirthdayWild("d.[生年月日]", dayEki, strTermDate)
+                pstrSqlWhere += GetSqlBirthdayWild("d.[生年月日]", dayBirthday, strTermDate)
                 '生年月日フィールドをORDER BY句に追加
                 pstrSqlOrder += "d.[生年月日]ASC"
             End If
@@ -903,7 +903,7 @@ Partial Public Class FormBasisContents
                 DigitNumBarcode = 0
                 For intCnt = 0 To Mstバーコード書式.Length - 1
                     If Mstバーコード項目使用可否(intCnt) = True Then
-                        Select Case CType(Mstバーコード項目(intCnt), BarcodeItemKind)
+                        Select Case Mstバーコード項目(intCnt)
                             Case BarcodeItemKind.NONE
                                 Continue For
                             ' When the irregular item is used, its width alone is the length and
@@ -1134,9 +1134,9 @@ Partial Public Class FormBasisContents
         End If
 
         Dim strInput As String
-        Dim strInputLen As Integer = strValue.Length
+        Dim intInputLen As Integer = strValue.Length
         ' Input longer than 8 characters (Western) or 7 characters (era) is cut to that length.
-        If strInputLen > intDateDigit Then
+        If intInputLen > intDateDigit Then
             strInput = strValue.Substring(0, intDateDigit)
         Else
             strInput = strValue
@@ -1144,7 +1144,7 @@ Partial Public Class FormBasisContents
 
         '桁数が足りていたら完全一致クエリーに切り替える
         '足りない場合も、フォーマット検証が必要（テキトな文字でヒットしてしまう）
-        If strInputLen >= intDateDigit Then
+        If intInputLen >= intDateDigit Then
             '年号の変換 
             Dim strResult As String = AppGlobal.Format.ActionDateControlLostFocus(strInput)
             ' At full length the value is converted and parsed as one date and compared for
@@ -1168,15 +1168,15 @@ Partial Public Class FormBasisContents
         ' Western input, and any input of four digits or fewer, is matched against the tail of the
         ' yyyyMMdd text, so "0401" matches every April 1st. Era input of five or six digits needs
         ' the era year, which the branch below computes.
-        If isGG = True OrElse strInputLen <= 4 Then
+        If isGG = True OrElse intInputLen <= 4 Then
 
             ' Database kinds other than SQL Server and Jet give Nothing, which fails the barcode
             ' search.
             Select Case AppGlobal.DB.Kind
                 Case DatabaseKind.SqlServer
-                    Return "RIGHT(CONVERT(VARCHAR," & strField & ",112)," & strInputLen.ToString & ")='" & strInput & "'"
+                    Return "RIGHT(CONVERT(VARCHAR," & strField & ",112)," & intInputLen.ToString & ")='" & strInput & "'"
                 Case DatabaseKind.MdbJet, DatabaseKind.MdbJetDouble
-                    Return "Right(Format(" & strField & ",'yyyyMMdd')," & strInputLen.ToString & ")='" & strInput & "'"
+                    Return "Right(Format(" & strField & ",'yyyyMMdd')," & intInputLen.ToString & ")='" & strInput & "'"
                 Case Else
                     Return Nothing
             End Select
@@ -1213,11 +1213,11 @@ Partial Public Class FormBasisContents
 
                     strCaseTaisyou += "" & " ELSE CONVERT(VARCHAR," & strField & ",112)"
                     strCaseTaisyou += " END)"
-                    strArr(0) = "RIGHT(" & strCaseTaisyou & "," & strInputLen.ToString & ")"
+                    strArr(0) = "RIGHT(" & strCaseTaisyou & "," & intInputLen.ToString & ")"
                     strArr(1) = "='" & strInput & "'"
                     Return String.Concat(strArr(0), strArr(1))
                 Case DatabaseKind.MdbJet, DatabaseKind.MdbJetDouble
-                    strArr(0) = "Right(Format(" & strField & ",'eeMMdd')," & strInputLen.ToString & ")"
+                    strArr(0) = "Right(Format(" & strField & ",'eeMMdd')," & intInputLen.ToString & ")"
                     strArr(1) = "='" & strInput & "'"
                     Return String.Concat(strArr(0), strArr(1))
                 Case Else

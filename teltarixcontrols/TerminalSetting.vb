@@ -1023,7 +1023,7 @@ Public Class TerminalSetting
         Dim strSqlComputerName As String
 
         Dim strValues() As String = {"[CodeS]", "[DataI]", "[DataS]", "[DataD]"}
-        Dim sbSql As String
+        Dim strSql As String
         Dim i As Integer
 
         strSqlMstID = GetSqlStringValue(strMstID)
@@ -1033,37 +1033,37 @@ Public Class TerminalSetting
         strUserID = GetSqlStringValue(userLogin.UserID)
 
         If bolUpdate Then
-            sbSql = "UPDATE [汎用マスタ] SET "
+            strSql = "UPDATE [汎用マスタ] SET "
 
             For i = 0 To strValues.Length - 1
                 If i > 0 Then
-                    sbSql += "," & strValues(i) & "=" & strSqlValues(i)
+                    strSql += "," & strValues(i) & "=" & strSqlValues(i)
                 Else
-                    sbSql += strValues(i) & "=" & strSqlValues(i)
+                    strSql += strValues(i) & "=" & strSqlValues(i)
                 End If
             Next
 
-            sbSql += ",[UpdateTime]=" & strCurrent
-            sbSql += ",[UpdateUser]=" & strUserID
+            strSql += ",[UpdateTime]=" & strCurrent
+            strSql += ",[UpdateUser]=" & strUserID
             If strSqlComputerName.Equals("NULL") Or strSqlComputerName.Equals("''") Then
-                sbSql += " WHERE [ID]=" & strSqlMstID & " AND ([設定端末]IS NULL OR [設定端末]='') AND [CodeI]=" & strCodeI & ";"
+                strSql += " WHERE [ID]=" & strSqlMstID & " AND ([設定端末]IS NULL OR [設定端末]='') AND [CodeI]=" & strCodeI & ";"
             Else
-                sbSql += " WHERE [ID]=" & strSqlMstID & " AND " & dbOperate.GetUpperSql("[設定端末]") & "=" & strSqlComputerName.ToUpper & " AND [CodeI]=" & strCodeI & ";"
+                strSql += " WHERE [ID]=" & strSqlMstID & " AND " & dbOperate.GetUpperSql("[設定端末]") & "=" & strSqlComputerName.ToUpper & " AND [CodeI]=" & strCodeI & ";"
             End If
         Else
-            sbSql = "INSERT INTO [汎用マスタ]([ID],[設定端末],[CodeI]"
+            strSql = "INSERT INTO [汎用マスタ]([ID],[設定端末],[CodeI]"
             For i = 0 To strValues.Length - 1
-                sbSql += "," & strValues(i)
+                strSql += "," & strValues(i)
             Next
-            sbSql += ",[UpdateTime],[UpdateUser])VALUES(" & strSqlMstID & "," & strSqlComputerName & "," & strCodeI
+            strSql += ",[UpdateTime],[UpdateUser])VALUES(" & strSqlMstID & "," & strSqlComputerName & "," & strCodeI
             For i = 0 To strValues.Length - 1
-                sbSql += "," & strSqlValues(i)
+                strSql += "," & strSqlValues(i)
             Next
-            sbSql += "," & strCurrent & "," & strUserID & ");"
+            strSql += "," & strCurrent & "," & strUserID & ");"
         End If
 
         Erase strValues
-        Return sbSql
+        Return strSql
     End Function
 
     ''' <summary>動作モードを保存</summary>

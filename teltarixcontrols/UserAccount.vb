@@ -1291,7 +1291,6 @@ Public Class UserAccount
         Dim intRecord As Integer
         Dim bolSetData As Boolean
         Dim bytData As Byte
-        Dim intTemp As Integer
 
         'ゲストユーザー
         If intLevel < UserAccount.LEVEL_GUESTUSER Then
@@ -1302,8 +1301,7 @@ Public Class UserAccount
         For intRecord = 0 To Me.mRestrictGuestUser.Length - 1
             mRestrictGuestUser(intRecord) = bytData
             If bytData = UserAccount.RESTRICT_ALL And Not datRow Is Nothing Then
-                intTemp = mRestrictGuestUserIndex(intRecord)
-                Select Case intTemp
+                Select Case mRestrictGuestUserIndex(intRecord)
                     Case UserAccount.CONTENTS_INDEX_GUESTUSER
                         '0 = 期日前受付
                         mRestrictGuestUser(intRecord) = datRow("R期日前受付")
