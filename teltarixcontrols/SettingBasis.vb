@@ -332,7 +332,7 @@ Public Class SettingBasis
                 End If
             Next nocnt
         Catch ex As OleDbException
-            Dim cnt As Integer = ex.Errors(0).NativeError
+            Dim intNativeError As Integer = ex.Errors(0).NativeError
             dbException = New ExceptionDbUpdate(ex.Message, ex, strSql)
 
             blnIsSuccess = False
@@ -760,7 +760,7 @@ Public Class SettingBasis
         '値を文字列に
         Dim strValueWords As String() = New String(intIndexEnd) {}
         Dim nocnt As Integer
-        Dim ix, j, jx As Integer
+        Dim ix, intValueLength, jx As Integer
         ' テーブルで文字扱い（nvarchar型orテキスト）
         ' のフィールドに'で囲まれた文字列を含む値を与える
         ' 場合はNを加えるなど調整
@@ -784,8 +784,8 @@ Public Class SettingBasis
                     ' name contained in it counts. Only quoted values get the prefix: 'abc'
                     ' becomes N'abc', while NULL stays as is.
                     If strNwords.IndexOf(strFields(ix)) >= 0 Then
-                        j = Len(strValueWords(ix))
-                        If (j >= 2) And (Right(strValueWords(ix), 1) = "'") And _
+                        intValueLength = Len(strValueWords(ix))
+                        If (intValueLength >= 2) And (Right(strValueWords(ix), 1) = "'") And _
                             (Left(strValueWords(ix), 1) = "'") Then
                             strValueWords(ix) = "N" & strValueWords(ix)
                         End If
@@ -882,11 +882,8 @@ Public Class SettingBasis
                                               ByRef strFields As String(), _
                                               ByRef strValues As String(), _
                                               ByRef strWhere As String) As String
-        Dim strSql As String
-
-        strSql = getSqlText(strTable, dbOperate, usrAccount, _
-                            strFields, strValues, strWhere)
-        Return strSql
+        Return getSqlText(strTable, dbOperate, usrAccount, _
+                          strFields, strValues, strWhere)
     End Function
 
     ''' <summary>
@@ -952,10 +949,7 @@ Public Class SettingBasis
                         ByRef strValues As String(), _
                         ByRef strWhere As String _
                     ) As String
-        Dim strSql As String
-
-        strSql = getSqlTextForUpdate("汎用マスタ", AppGlobal.DB, AppGlobal.User, strFields, strValues, strWhere)
-        Return strSql
+        Return getSqlTextForUpdate("汎用マスタ", AppGlobal.DB, AppGlobal.User, strFields, strValues, strWhere)
     End Function
 
     ''' <summary>
@@ -982,11 +976,7 @@ Public Class SettingBasis
     Protected Shadows Function GetSqlTextForUpdateS(ByRef strFields As String(), _
                                                 ByRef strValues As String(), _
                                                 ByRef strWhere As String) As String
-        Dim strSql As String
-
-        strSql = getSqlTextForUpdate("SENCOM", Nothing, Nothing, strFields, strValues, strWhere)
-
-        Return strSql
+        Return getSqlTextForUpdate("SENCOM", Nothing, Nothing, strFields, strValues, strWhere)
     End Function
 
     ''' <summary>

@@ -83,7 +83,6 @@ Partial Public Class SystemSetting
         mAcceptHistoryCount(0) = 5
         mAcceptSoundKind(0) = SoundKind.NONE
         mAcceptSoundPath(0) = String.Empty
-        '#5560追加
         If mSystemBefore Then
             ' mSystemBefore selects the default: 0 for the basic case, or a 90-day grace period
             ' otherwise.
@@ -100,7 +99,6 @@ Partial Public Class SystemSetting
             mAcceptShowMessage(0) = True
         End If
 
-        '#5560追加
         If mSystemBefore Then
             ' This default depends on mSystemBefore: shown when it is True, hidden otherwise.
             mAcceptShowDayAttention(0) = True

@@ -163,7 +163,7 @@ Partial Public Class SystemSetting
         Dim startSencom As Boolean = False
         ' Errors are held here instead of thrown, so the table is always disposed and the pending
         ' slots are reset before the exception leaves this method.
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
 
         ' This resets pending to saved first. The readers below then start from a known state, and
         ' any unsaved edits are dropped.
@@ -222,11 +222,11 @@ Partial Public Class SystemSetting
             End If
         Catch expErr As MessageDialogErrorException
             ' Dialog errors are kept as they are so their message reaches the user unchanged.
-            process = expErr
+            objDlgException = expErr
         Catch exp As System.Exception
             ' Any other failure, including a failure in the query itself, is wrapped as a select
             ' error that keeps the original as its inner exception.
-            process = New ExceptionDbSelect(exp.Message, exp)
+            objDlgException = New ExceptionDbSelect(exp.Message, exp)
         End Try
 
         ' The table is disposed on both the success path and the error path.
@@ -237,11 +237,11 @@ Partial Public Class SystemSetting
 
 
         ' エラーの場合は例外を上げる
-        If Not IsNothing(process) Then
+        If Not IsNothing(objDlgException) Then
             ' This discards the partly read pending values. The saved slot still holds the last
             ' good load.
             propertyValuesCopy(0, 1)
-            Throw process
+            Throw objDlgException
         End If
 
         ' When the names are missing, the method returns without an exception. Pending is reset,
@@ -506,7 +506,7 @@ Partial Public Class SystemSetting
             getErrorLogDirPath(datSencom)
 
 
-            ' S-1112 情報公開に伴う再交付申請の廃止に対応する
+            ' 情報公開に伴う再交付申請の廃止に対応する
             getAcceptReissueAndVote(datSencom)
             ' 異動時に期日前複数回目かどうか
             getAcceptAbsentDifferentAttr(datSencom)
@@ -548,9 +548,9 @@ Partial Public Class SystemSetting
         Catch expErr As MessageDialogErrorException
             ' This uses the same wrapping as the first query. Nothing read from the general master
             ' is committed if any reader fails.
-            process = expErr
+            objDlgException = expErr
         Catch exp As System.Exception
-            process = New ExceptionDbSelect(exp.Message, exp)
+            objDlgException = New ExceptionDbSelect(exp.Message, exp)
         End Try
 
 
@@ -561,11 +561,11 @@ Partial Public Class SystemSetting
         End If
 
         ' エラーの場合は例外を上げる
-        If Not IsNothing(process) Then
+        If Not IsNothing(objDlgException) Then
             ' This drops every pending value read by both queries. This includes the SENCOM
             ' values, which are never committed on this path.
             propertyValuesCopy(0, 1)
-            Throw process
+            Throw objDlgException
         End If
 
         ' This is always True here, because the False case returned earlier.
@@ -620,7 +620,7 @@ Partial Public Class SystemSetting
             Throw New ExceptionCommon("データベース接続が行われていません。")
         End If
 
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
 
         ' Pending is reset to saved before the reload. After that, the final commit changes only
         ' the place-number values, but any other unsaved edits are lost.
@@ -638,9 +638,9 @@ Partial Public Class SystemSetting
             getPlaceNumber(datSencom)
 
         Catch expErr As MessageDialogErrorException
-            process = expErr
+            objDlgException = expErr
         Catch exp As System.Exception
-            process = New ExceptionDbSelect(exp.Message, exp)
+            objDlgException = New ExceptionDbSelect(exp.Message, exp)
         End Try
 
 
@@ -651,11 +651,11 @@ Partial Public Class SystemSetting
         End If
 
         ' エラーの場合は例外を上げる
-        If Not IsNothing(process) Then
+        If Not IsNothing(objDlgException) Then
             ' On failure, the saved place-number values stay as they were and pending is reset to
             ' match them.
             propertyValuesCopy(0, 1)
-            Throw process
+            Throw objDlgException
         End If
 
         ' Because pending was reset to saved first, this commit changes only what getPlaceNumber
@@ -670,7 +670,7 @@ Partial Public Class SystemSetting
     '+++++++++++++++++++++++++++++++++++++++++++++
     Public Sub SaveSystemData(ByRef dbOperate As Database)
 
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
         ' The delegates are added in order and handed to ActionSavePropaty as one batch. Failures
         ' come back as a return value, not as a thrown exception.
         Dim procCall As New ArrayList
@@ -678,9 +678,9 @@ Partial Public Class SystemSetting
         ' Only the system data setting is written by this method.
         procCall.Add(New SetPropatyCall(AddressOf setSystemData))
 
-        process = ActionSavePropaty(dbOperate, procCall)
+        objDlgException = ActionSavePropaty(dbOperate, procCall)
 
-        If process Is Nothing Then
+        If objDlgException Is Nothing Then
 
             ' Only this one setting is committed. Other pending edits stay pending and are not
             ' written.
@@ -692,8 +692,8 @@ Partial Public Class SystemSetting
         procCall.Clear()
         procCall = Nothing
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -705,7 +705,7 @@ Partial Public Class SystemSetting
     '+++++++++++++++++++++++++++++++++++++++++++++
     Public Sub SaveDivideDefault(ByRef dbOperate As Database)
 
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
         Dim procCall As New ArrayList
 
 
@@ -715,16 +715,16 @@ Partial Public Class SystemSetting
         procCall.Add(New SetPropatyCall(AddressOf setDivideDefaultName1))
         procCall.Add(New SetPropatyCall(AddressOf setDivideDefaultName2))
 
-        process = ActionSavePropaty(dbOperate, procCall)
+        objDlgException = ActionSavePropaty(dbOperate, procCall)
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
         procCall.Clear()
         procCall = Nothing
 
-        If process Is Nothing Then
+        If objDlgException Is Nothing Then
 
             ' mDivideDefaultAll and mDivideDefaultDouble are both committed here, even though only
             ' three writers ran.
@@ -735,8 +735,8 @@ Partial Public Class SystemSetting
 
         End If
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -747,7 +747,7 @@ Partial Public Class SystemSetting
     '+++++++++++++++++++++++++++++++++++++++++++++
     Public Sub SaveSetting(ByRef dbOperate As Database)
 
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
         Dim procCall As New ArrayList
 
         ' The prefecture and local-name settings are written only for a master user. For other
@@ -890,7 +890,7 @@ Partial Public Class SystemSetting
             procCall.Add(New SetPropatyCall(AddressOf setLoginPasswordOmit))
             'エラーログ出力フォルダ
             procCall.Add(New SetPropatyCall(AddressOf setErrorLogDirPath))
-            ' S-1112 情報公開に伴う再交付申請の廃止に対応する
+            ' 情報公開に伴う再交付申請の廃止に対応する
             procCall.Add(New SetPropatyCall(AddressOf setAcceptReissueAndVote))
             ' 異動時に期日前複数回目かどうか
             procCall.Add(New SetPropatyCall(AddressOf setAcceptAbsentDifferentAttr))
@@ -1008,9 +1008,9 @@ Partial Public Class SystemSetting
 
         ' All writers selected above by role and by mSystemBefore run as one call. The error, if
         ' any, is returned rather than thrown.
-        process = ActionSavePropaty(dbOperate, procCall)
+        objDlgException = ActionSavePropaty(dbOperate, procCall)
 
-        If process Is Nothing Then
+        If objDlgException Is Nothing Then
 
             ' This commits all pending values to saved only on success. On failure, the user's
             ' pending edits are kept, so they can be retried or discarded with ResetSaveSetting.
@@ -1022,8 +1022,8 @@ Partial Public Class SystemSetting
         procCall.Clear()
         procCall = Nothing
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
         ' 端末情報に取得データをセットする
@@ -1040,7 +1040,7 @@ Partial Public Class SystemSetting
     '+++++++++++++++++++++++++++++++++++++++++++++
     Public Sub SaveSettingAccept(ByRef dbOperate As Database)
 
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
         Dim procCall As New ArrayList
 
         ' Only an administrator may change which voter-list fields are entered.
@@ -1197,11 +1197,11 @@ Partial Public Class SystemSetting
         'procCall.Add(New SetPropatyCall(AddressOf setAbsentChecker))                 ' 期日前投票者照合ツールの起動ボタン表示設定
 
 
-        process = ActionSavePropaty(dbOperate, procCall)
+        objDlgException = ActionSavePropaty(dbOperate, procCall)
 
         ' This uses the same rule as SaveSetting. Success commits every pending value, and failure
         ' leaves the pending values for a retry.
-        If process Is Nothing Then
+        If objDlgException Is Nothing Then
 
             propertyValuesCopy(1, 0)
 
@@ -1210,8 +1210,8 @@ Partial Public Class SystemSetting
         procCall.Clear()
         procCall = Nothing
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -1229,10 +1229,10 @@ Partial Public Class SystemSetting
         ' in-memory saved and pending slots are not changed.
         Dim updatecall As New UpdateTableCall(AddressOf UpdateTableG)
 
-        Dim process As MessageDialogErrorException = ActionSaveTable(dbOperate, updatecall, datUpdate, datBefore)
+        Dim objDlgException As MessageDialogErrorException = ActionSaveTable(dbOperate, updatecall, datUpdate, datBefore)
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -1249,10 +1249,10 @@ Partial Public Class SystemSetting
         ' It also leaves the setting slots untouched.
         Dim updatecall As New UpdateTableCall(AddressOf UpdateTableS)
 
-        Dim process As MessageDialogErrorException = ActionSaveTable(dbOperate, updatecall, datUpdate, datBefore)
+        Dim objDlgException As MessageDialogErrorException = ActionSaveTable(dbOperate, updatecall, datUpdate, datBefore)
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -1263,14 +1263,14 @@ Partial Public Class SystemSetting
     '+++++++++++++++++++++++++++++++++++++++++++++
     Public Sub SaveWayOfSetNoElection(ByRef dbOperate As Database)
 
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
         Dim procCall As New ArrayList
 
         procCall.Add(New SetPropatyCall(AddressOf setWayOfNoElection))
 
-        process = ActionSavePropaty(dbOperate, procCall)
+        objDlgException = ActionSavePropaty(dbOperate, procCall)
 
-        If process Is Nothing Then
+        If objDlgException Is Nothing Then
 
             ' Only the no-election setting is committed. Other pending edits stay pending.
             mWayOfNoElection(0) = mWayOfNoElection(1)
@@ -1280,8 +1280,8 @@ Partial Public Class SystemSetting
         procCall.Clear()
         procCall = Nothing
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -1295,13 +1295,13 @@ Partial Public Class SystemSetting
             ' The quotes are part of the returned text, so it can be spliced directly into an IN
             ' list. For example, with mSystemBefore False the list reads
             ' IN('WKU00','WKZ00','WKU20','WKZ20','PLY00').
-            Dim um0 As String
+            Dim strQuotedID As String
             If mSystemBefore = True Then
-                um0 = "'WKU10'"
+                strQuotedID = "'WKU10'"
             Else
-                um0 = "'WKU20'"
+                strQuotedID = "'WKU20'"
             End If
-            Return um0
+            Return strQuotedID
         End Get
     End Property
 
@@ -1312,13 +1312,13 @@ Partial Public Class SystemSetting
         Get
             ' As in WKUn0, the quotes are included. This returns 'WKZ10' when mSystemBefore is
             ' True and 'WKZ20' otherwise.
-            Dim um0 As String
+            Dim strQuotedID As String
             If mSystemBefore = True Then
-                um0 = "'WKZ10'"
+                strQuotedID = "'WKZ10'"
             Else
-                um0 = "'WKZ20'"
+                strQuotedID = "'WKZ20'"
             End If
-            Return um0
+            Return strQuotedID
         End Get
     End Property
 
@@ -1331,7 +1331,7 @@ Partial Public Class SystemSetting
 
         ' Errors are collected and rethrown in the same wrapped form as the callers use. Dialog
         ' errors pass through unchanged.
-        Dim process As MessageDialogErrorException = Nothing
+        Dim objDlgException As MessageDialogErrorException = Nothing
 
         Try
             ' プロパティ用専用メソッドに従ってコーディング
@@ -1364,15 +1364,15 @@ Partial Public Class SystemSetting
 
             ' ↑Selectまわりからのエラーをキャッチする
         Catch expErr As MessageDialogErrorException
-            process = expErr
+            objDlgException = expErr
         Catch exp As System.Exception
             ' Any other failure inside the place-number readers is wrapped as a select error that
             ' keeps the original as its inner exception.
-            process = New ExceptionDbSelect(exp.Message, exp)
+            objDlgException = New ExceptionDbSelect(exp.Message, exp)
         End Try
 
-        If Not process Is Nothing Then
-            Throw process
+        If Not objDlgException Is Nothing Then
+            Throw objDlgException
         End If
 
     End Sub
@@ -1382,14 +1382,11 @@ Partial Public Class SystemSetting
     'SELECT文を返す
     '+++++++++++++++++++++++++++++++++++++++++++++
     Private Function getSelectSqlFromSENCOM() As String
-        Dim strSql As String
-
         ' GetSetting and RetryGetSettingPlaceNumber both use this one query, so the place-number
         ' readers see the same rows either way. The rows are sorted by c_id, c_key and c_skey, so
         ' the readers get a stable order.
-        strSql = "SELECT * FROM SENCOM WHERE [c_id]IN('00','17','18','19','20','35','80','94','9B','9C') " & _
-                 "ORDER BY [c_id] ASC,[c_key] ASC,[c_skey] ASC;"
-        Return strSql
+        Return "SELECT * FROM SENCOM WHERE [c_id]IN('00','17','18','19','20','35','80','94','9B','9C') " & _
+               "ORDER BY [c_id] ASC,[c_key] ASC,[c_skey] ASC;"
     End Function
 
 End Class

@@ -228,7 +228,7 @@ Partial Public Class SystemSetting
             ' Negative stored counts are raised to 0, so -3 in DataI is loaded as 0.
             ' setReactivationCount does not clamp, so a negative value in memory is saved as is
             ' and read back as 0.
-            If DirectCast(mReactivationCount(1), Integer) < 0 Then
+            If mReactivationCount(1) < 0 Then
                 mReactivationCount(1) = 0
             End If
         End If
