@@ -142,17 +142,17 @@ Partial Public Class AcceptAddDeputy
                 ' SelectedName1 stays empty.
                 If Not Me.mOwner.DeputyName(0) Is Nothing Then
                 Else
-                    Dim dash1() As DataRow = datVoteInfo.Select("[代理補助者氏名１] IS NOT NULL AND [取消日時] IS NULL")
-                    If dash1.Length() > 0 Then
-                        selected_deputy_name1 = Me.GetString(dash1(0)("代理補助者氏名１"))
+                    Dim datDeputyName1() As DataRow = datVoteInfo.Select("[代理補助者氏名１] IS NOT NULL AND [取消日時] IS NULL")
+                    If datDeputyName1.Length() > 0 Then
+                        selected_deputy_name1 = Me.GetString(datDeputyName1(0)("代理補助者氏名１"))
                     End If
                 End If
 
                 If Not Me.mOwner.DeputyName(1) Is Nothing Then
                 Else
-                    Dim dash2() As DataRow = datVoteInfo.Select("[代理補助者氏名２] IS NOT NULL AND [取消日時] IS NULL")
-                    If dash2.Length() > 0 Then
-                        selected_deputy_name2 = Me.GetString(dash2(0)("代理補助者氏名２"))
+                    Dim datDeputyName2() As DataRow = datVoteInfo.Select("[代理補助者氏名２] IS NOT NULL AND [取消日時] IS NULL")
+                    If datDeputyName2.Length() > 0 Then
+                        selected_deputy_name2 = Me.GetString(datDeputyName2(0)("代理補助者氏名２"))
                     End If
                 End If
 

@@ -30,8 +30,7 @@ Public Class AppGlobal
     Public Shared ReadOnly Property SystemModeBefore() As Boolean
         Get
             ' Always returns False.
-            Dim blnReturn As Boolean = False
-            Return blnReturn
+            Return False
         End Get
     End Property
 

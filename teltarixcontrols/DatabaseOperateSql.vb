@@ -83,9 +83,7 @@ Friend Class DatabaseOperateSql
         Try
             Connetion.Close()
         Catch ex As Exception
-            Dim strMessage As String = ex.Message & ERROR_FOOTER
-
-            Throw New ExceptionDbConnect(strMessage, ex)
+            Throw New ExceptionDbConnect(ex.Message & ERROR_FOOTER, ex)
         End Try
     End Sub
 
@@ -583,8 +581,7 @@ Friend Class DatabaseOperateSql
     Private Function CreateConnection() As SqlConnection
         ' Read on every call. A missing ClientSqlServer entry makes the indexer return Nothing and
         ' fails here. Pooling reuses physical connections between calls.
-        Dim strConnectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("ClientSqlServer").ConnectionString()
-        Return New SqlConnection(strConnectionString)
+        Return New SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("ClientSqlServer").ConnectionString())
     End Function
 #End Region
 

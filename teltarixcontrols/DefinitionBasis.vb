@@ -109,7 +109,7 @@ End Enum
 'Enum BarcodeItemKind
 Public Enum BarcodeItemKind
     'Num
-    NONE = -2147483648
+    NONE = Integer.MinValue
 
     '0    BarcodeItemKind.投票区コード  File:帳票作成/帳票出力.aspx
     '1    BarcodeItemKind.簿冊番号  File:帳票作成/帳票出力.aspx

@@ -124,13 +124,13 @@ Public Class ElectionData
         Dim intRtn As Integer
 
         If TypeOf obj Is ElectionData Then
-            Dim cntData As ElectionData = CType(obj, ElectionData)
+            Dim datOther As ElectionData = CType(obj, ElectionData)
             ' TimeSpan.Days counts whole days and drops the remainder, so two elections less than
             ' 24 hours apart are ordered by ID. For example, 10:00 and 09:00 on the next day give
             ' 0 days. Negative results put this election earlier.
-            intRtn = Me.ExecuteDay.Subtract(cntData.ExecuteDay).Days
+            intRtn = Me.ExecuteDay.Subtract(datOther.ExecuteDay).Days
             If intRtn = 0 Then
-                intRtn = Me.ID - cntData.ID
+                intRtn = Me.ID - datOther.ID
             End If
         Else
             ' A non-ElectionData argument, including Nothing, ranks as equal rather than raising

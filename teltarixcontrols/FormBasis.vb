@@ -265,9 +265,9 @@ Public Class FormBasis : Inherits Page
         Dim dlgMessage As New MessageDialog()   '表示ボックス
 
         '「問い合わせ」ボタンを表示
-        Dim bolResult As String = dlgMessage.ShowQuestion(frmOwner, strMessage, bolFocusOK)
+        Dim strResult As String = dlgMessage.ShowQuestion(frmOwner, strMessage, bolFocusOK)
         dlgMessage = Nothing
-        Return bolResult
+        Return strResult
     End Function
 
 #End Region
@@ -846,7 +846,7 @@ p_exit:
         If intBirthday = Integer.MinValue Then Return Integer.MinValue
 
         '年齢計算
-        intResult = (CInt(AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(datBasis, "yyyyMMdd"))) - intBirthday) \ 10000
+        intResult = (AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(datBasis, "yyyyMMdd")) - intBirthday) \ 10000
 
         'マイナスは初期化
         If intResult < 0 Then Return Integer.MinValue
@@ -857,9 +857,9 @@ p_exit:
         Dim intBirthday As Integer
         Dim intBasis As Integer
         Dim intResult As Integer
-        intBirthday = CInt(AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(datBirthday, "yyyyMMdd")))
+        intBirthday = AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(datBirthday, "yyyyMMdd"))
 
-        intBasis = CInt(AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(datBasis, "yyyyMMdd")))
+        intBasis = AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(datBasis, "yyyyMMdd"))
 
         ' Same rule as the integer overload, with both dates first rendered as yyyyMMdd through
         ' ToGG.
@@ -944,7 +944,7 @@ p_exit:
 
         '基本情報取得
         Dim strFileName As String = Nothing
-        Dim strMail As String = Nothing     'ユーザーID
+        Dim strUserID As String = Nothing     'ユーザーID
         Dim strLogData As String            '書き込みログ文字列
 
         '1日は1ファイルに保存
@@ -955,21 +955,21 @@ p_exit:
         strFileName = strHeader & datLog.ToString("yyyyMMdd", Me.mLogOperateDateFormat) & If(usrAccount Is Nothing, String.Empty, usrAccount.UserID) & ".log"
 
         'ユーザーID取得
-        strMail = Nothing
+        strUserID = Nothing
         If Not usrAccount Is Nothing Then
-            strMail = usrAccount.UserID
+            strUserID = usrAccount.UserID
         End If
         'ユーザーID不明の場合
-        If String.IsNullOrEmpty(strMail) Then
+        If String.IsNullOrEmpty(strUserID) Then
             ' The log body shows this marker when no user ID is known.
-            strMail = "(未設定)"
+            strUserID = "(未設定)"
         End If
 
         '共通項目まで設定
         strLogData = "----------------------------------------" _
                    & ControlChars.NewLine & "操作種別" & ControlChars.Tab & strTitle _
                    & ControlChars.NewLine & "操作日時" & ControlChars.Tab & datLog.ToString("yyyy/MM/dd HH:mm:ss") _
-                   & ControlChars.NewLine & "操作ユーザー" & ControlChars.Tab & strMail
+                   & ControlChars.NewLine & "操作ユーザー" & ControlChars.Tab & strUserID
 
         '操作時の場合
         If Not String.IsNullOrEmpty(strOperate) Then
@@ -1017,13 +1017,13 @@ p_exit:
 
         '存在するかチェックしてファイル作成
         Dim strLogFile As String = Path.Combine(strFolder, strFileName)
-        Dim concording As FileInfo = New FileInfo(strLogFile)
+        Dim infLogFile As FileInfo = New FileInfo(strLogFile)
         Dim fs As FileStream = Nothing
         ' If creation fails, the path is set to Nothing, so the StreamWriter below throws and the
         ' write reports False.
         Try
-            If Not concording.Exists Then
-                fs = concording.Create()
+            If Not infLogFile.Exists Then
+                fs = infLogFile.Create()
             End If
         Catch expError As Exception
             'ファイル作成失敗の場合
@@ -1033,7 +1033,7 @@ p_exit:
             ' the StreamWriter opens the same file.
             If fs IsNot Nothing Then fs.Dispose()
             fs = Nothing
-            concording = Nothing
+            infLogFile = Nothing
         End Try
 
         'ファイル書き込み

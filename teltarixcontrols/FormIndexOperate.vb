@@ -87,14 +87,14 @@ Public Class FormIndexOperate
     End Function
 
     Public Shared Function Is不在受理船員(ByVal intIndex As Integer) As Boolean
-        Return intIndex = 422 Or _
-               intIndex = 423
+        Return intIndex = FormIndex.不在受理_船員指定 Or _
+               intIndex = FormIndex.不在受理_船員洋上
     End Function
 
     Public Shared Function Is不在受理交付不要(ByVal intIndex As Integer) As Boolean
-        Return intIndex = 422 Or _
-               intIndex = 423 Or _
-               intIndex = 424
+        Return intIndex = FormIndex.不在受理_船員指定 Or _
+               intIndex = FormIndex.不在受理_船員洋上 Or _
+               intIndex = FormIndex.不在受理_南極
     End Function
 
     Public Shared Function Is不在返票以外(ByVal intIndex As Integer) As Boolean
@@ -106,39 +106,39 @@ Public Class FormIndexOperate
     '投票受付一覧（期日前、当日）---------------------------------------------
 
     Public Shared Function Is投票受付(ByVal intIndex As Integer) As Boolean
-        Return intIndex = 100 Or intIndex = 200
+        Return intIndex = FormIndex.期日前_投票 Or intIndex = FormIndex.当日_投票
     End Function
 
     Public Shared Function Is入場券再発行(ByVal intIndex As Integer) As Boolean
-        Return intIndex = 102 Or intIndex = 202
+        Return intIndex = FormIndex.期日前_入場 Or intIndex = FormIndex.当日_入場
     End Function
 
     '投票状態変更集ーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーー
     Public Shared Function Is期日前投票状態変更(ByVal intIndex As Integer) As Boolean
         ' Screen 101 is the proxy registration screen, matched by Is代理投票登録. It and 104 get no
         ' status change.
-        Return (intIndex \ 100 = FormKind.期日前) And (intIndex <> 101) And (intIndex <> 104)
+        Return (intIndex \ 100 = FormKind.期日前) And (intIndex <> FormIndex.期日前_代理) And (intIndex <> FormIndex.期日前_投票状況)
     End Function
 
     Public Shared Function Is当日投票状態変更(ByVal intIndex As Integer) As Boolean
-        Return (intIndex \ 100 = FormKind.当日) And (intIndex <> 201)
+        Return (intIndex \ 100 = FormKind.当日) And (intIndex <> FormIndex.当日_代理)
     End Function
 
     Public Shared Function Is期日前投票実施(ByVal intIndex As Integer) As Boolean
         ' And binds tighter than Or, so 100 is always True and 102 is True only when
         ' AcceptReissueAndVote is set.
-        Return intIndex = 100 Or intIndex = 102 And AppGlobal.System.AcceptReissueAndVote
+        Return intIndex = FormIndex.期日前_投票 Or intIndex = FormIndex.期日前_入場 And AppGlobal.System.AcceptReissueAndVote
     End Function
 
     '当日投票状態変更集ーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーー
     Public Shared Function Is当日投票実施(ByVal intIndex As Integer) As Boolean
         ' As with early voting, 200 is always True and 202 depends on AcceptReissueAndVote.
-        Return intIndex = 200 Or intIndex = 202 And AppGlobal.System.AcceptReissueAndVote
+        Return intIndex = FormIndex.当日_投票 Or intIndex = FormIndex.当日_入場 And AppGlobal.System.AcceptReissueAndVote
     End Function
 
     '代理投票登録ーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーーー
     Public Shared Function Is代理投票登録(ByVal intIndex As Integer) As Boolean
-        Return intIndex = 101 Or intIndex = 201
+        Return intIndex = FormIndex.期日前_代理 Or intIndex = FormIndex.当日_代理
     End Function
 
 End Class

@@ -1003,18 +1003,18 @@ Public Class FormatValue
             ' The input is a Western yyyyMMdd number. For example, "19890108" with an era starting
             ' 19890108 gives the era name followed by "01年01月08日", or "元年01月08日" when pIsFirst is
             ' set.
-            Dim pResT As Integer = pDate \ 10000 - intSkey \ 10000 + 1
+            Dim intJPYear As Integer = pDate \ 10000 - intSkey \ 10000 + 1
             If pZeroFlg = True Then
-                strResult = strResult & pResT.ToString("00") & "年"
+                strResult = strResult & intJPYear.ToString("00") & "年"
                 strResult = strResult & ((pDate Mod 10000) \ 100).ToString("00") & "月"
                 strResult = strResult & (pDate Mod 100).ToString("00") & "日"
             Else
-                strResult = strResult & pResT.ToString() & "年"
+                strResult = strResult & intJPYear.ToString() & "年"
                 strResult = strResult & ((pDate Mod 10000) \ 100).ToString() & "月"
                 strResult = strResult & (pDate Mod 100).ToString() & "日"
             End If
             wkStr = String.Empty
-            If pResT.Equals(1) Then
+            If intJPYear.Equals(1) Then
                 If pIsFirst Then
                     If pZeroFlg Then
                         ' Only the year carries 年, so this replacement touches nothing else.
@@ -1066,7 +1066,7 @@ Public Class FormatValue
               Integer.TryParse(dr(dr.Length - 1).Item("c_skey").ToString(), intSkey) Then
             strResult = dr(dr.Length - 1).Item("c_data").ToString()
 
-            Dim pResT As Integer = pDate \ 10000 - intSkey \ 10000 + 1
+            Dim intJPYear As Integer = pDate \ 10000 - intSkey \ 10000 + 1
 
             If strFormatText.IndexOf("yyyy") >= 0 Then
                 ' The first four characters of the formatted text are taken as the Western year,
@@ -1074,8 +1074,8 @@ Public Class FormatValue
                 ' of those four characters is replaced. For example, with an era starting
                 ' 19890108, the date 1995/03/15 and JPDATE_NORMAL, "1995年3月15日" becomes the era
                 ' name followed by "7年3月15日".
-                strResult = strGGDate.Replace(strGGDate.Substring(0, 4), strResult & pResT.ToString)
-                If pResT.Equals(1) Then
+                strResult = strGGDate.Replace(strGGDate.Substring(0, 4), strResult & intJPYear.ToString)
+                If intJPYear.Equals(1) Then
                     If pIsFirst Then
                         strResult = strResult.Replace("1年", "元年")
                     End If
@@ -1101,7 +1101,7 @@ Public Class FormatValue
         'ローカル変数定義
         Dim js As New JavaScriptSerializer
         Dim wk As String = String.Empty
-        Dim intNo As String
+        Dim strNo As String
         Dim strGG As String
         Dim strEra As String
         Dim strEra_a As String
@@ -1112,7 +1112,7 @@ Public Class FormatValue
         ' already be loaded.
         For idxLoop As Integer = 0 To mTable.Rows.Count - 1
 
-            intNo = mTable.Rows(idxLoop).Item("c_key").ToString()
+            strNo = mTable.Rows(idxLoop).Item("c_key").ToString()
             strGG = mTable.Rows(idxLoop).Item("c_skey").ToString()
             strEra = mTable.Rows(idxLoop).Item("c_data").ToString()
             strEra_a = mTable.Rows(idxLoop).Item("c_wk").ToString()
@@ -1120,7 +1120,7 @@ Public Class FormatValue
             ' The lower-case property names no, year, era and era_a become the JSON keys, and all
             ' values are strings.
             eraList.Add(New EraInfo With {
-                            .no = intNo,
+                            .no = strNo,
                             .year = strGG,
                             .era = strEra,
                             .era_a = strEra_a})

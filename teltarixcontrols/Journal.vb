@@ -329,25 +329,25 @@ Public Class Journal
             For i As Integer = 0 To put_margin - 1
                 'テーブル行セル内がラベル以外だと、ラベルのTextプロパティを入力した値まで
                 'だだし行は一行ずつ下げて再度描写するため、ラベルは新規作成
-                Dim nslbl As New Web.UI.WebControls.Label
-                Dim nflbl As New Web.UI.WebControls.Label
-                Dim bglbl As New Web.UI.WebControls.Label
+                Dim lblTime As New Web.UI.WebControls.Label
+                Dim lblName As New Web.UI.WebControls.Label
+                Dim lblState As New Web.UI.WebControls.Label
 
                 'テーブル行数が表示件数以上ならその行を表示
                 If i <= dspTable.Rows.Count - 1 Then
                     ' Labels are looked up by row-suffixed ID, so row i must hold lblBasisTime,
                     ' lblBasisName and lblBasisState, each with suffix i.
-                    nslbl = dspTable.Rows(i).Cells(0).FindControl("lblBasisTime" & i)
-                    nflbl = dspTable.Rows(i).Cells(1).FindControl("lblBasisName" & i)
-                    bglbl = dspTable.Rows(i).Cells(2).FindControl("lblBasisState" & i)
+                    lblTime = dspTable.Rows(i).Cells(0).FindControl("lblBasisTime" & i)
+                    lblName = dspTable.Rows(i).Cells(1).FindControl("lblBasisName" & i)
+                    lblState = dspTable.Rows(i).Cells(2).FindControl("lblBasisState" & i)
 
-                    nslbl.Text = mLabelTime(i).Text
-                    nflbl.Text = mLabelName(i).Text
-                    bglbl.Text = mLabelState(i).Text
+                    lblTime.Text = mLabelTime(i).Text
+                    lblName.Text = mLabelName(i).Text
+                    lblState.Text = mLabelState(i).Text
 
-                    hsData(nslbl.ID) = nslbl.Text
-                    hsData(nflbl.ID) = nflbl.Text
-                    hsData(bglbl.ID) = bglbl.Text
+                    hsData(lblTime.ID) = lblTime.Text
+                    hsData(lblName.ID) = lblName.Text
+                    hsData(lblState.ID) = lblState.Text
                     'テーブル行数が表示件数行数に満たない場合は行を追加
                 Else
                     ' Rows past the table's current count are built here with the same ID scheme
@@ -465,27 +465,27 @@ Public Class Journal
                 End If
 
                 For i As Integer = 0 To cnt - 1
-                    Dim nslbl As New Web.UI.WebControls.Label
-                    Dim nflbl As New Web.UI.WebControls.Label
-                    Dim bglbl As New Web.UI.WebControls.Label
+                    Dim lblTime As New Web.UI.WebControls.Label
+                    Dim lblName As New Web.UI.WebControls.Label
+                    Dim lblState As New Web.UI.WebControls.Label
 
                     If pJournal.Rows.Count - 1 >= i Then
-                        nslbl = pJournal.Rows(i).Cells(0).FindControl("lblBasisTime" & i)
-                        nflbl = pJournal.Rows(i).Cells(1).FindControl("lblBasisName" & i)
-                        bglbl = pJournal.Rows(i).Cells(2).FindControl("lblBasisState" & i)
+                        lblTime = pJournal.Rows(i).Cells(0).FindControl("lblBasisTime" & i)
+                        lblName = pJournal.Rows(i).Cells(1).FindControl("lblBasisName" & i)
+                        lblState = pJournal.Rows(i).Cells(2).FindControl("lblBasisState" & i)
 
                         ' Row 0 is blanked on this path too. AddItem's in-place update test reads
                         ' mLabelState(0).Text, so this decides whether the next entry for the same
                         ' person overwrites row 0 or pushes a new row.
                         If i = 0 Then
-                            nslbl.Text = String.Empty
-                            nflbl.Text = String.Empty
-                            bglbl.Text = String.Empty
+                            lblTime.Text = String.Empty
+                            lblName.Text = String.Empty
+                            lblState.Text = String.Empty
                         End If
 
-                        mLabelTime(i) = nslbl
-                        mLabelName(i) = nflbl
-                        mLabelState(i) = bglbl
+                        mLabelTime(i) = lblTime
+                        mLabelName(i) = lblName
+                        mLabelState(i) = lblState
                     Else
                         ' Missing rows are appended with the same lblBasis ID scheme, so
                         ' FindControl finds them by index. The cell count is taken from row 0, so
@@ -545,26 +545,26 @@ Public Class Journal
 
             'ラベルのコントロールを配列に格納
             For i As Integer = 0 To cnt - 1
-                Dim nslbl As New Web.UI.WebControls.Label
-                Dim nflbl As New Web.UI.WebControls.Label
-                Dim bglbl As New Web.UI.WebControls.Label
+                Dim lblTime As New Web.UI.WebControls.Label
+                Dim lblName As New Web.UI.WebControls.Label
+                Dim lblState As New Web.UI.WebControls.Label
 
                 If pJournal.Rows.Count - 1 >= i Then
-                    nslbl = pJournal.Rows(i).Cells(0).FindControl("lblBasisTime" & i)
-                    nflbl = pJournal.Rows(i).Cells(1).FindControl("lblBasisName" & i)
-                    bglbl = pJournal.Rows(i).Cells(2).FindControl("lblBasisState" & i)
+                    lblTime = pJournal.Rows(i).Cells(0).FindControl("lblBasisTime" & i)
+                    lblName = pJournal.Rows(i).Cells(1).FindControl("lblBasisName" & i)
+                    lblState = pJournal.Rows(i).Cells(2).FindControl("lblBasisState" & i)
 
                     ' Row 0's labels held the template text measured above for the length limits
                     ' and the time format, so they are blanked before any entry is shown.
                     If i = 0 Then
-                        nslbl.Text = String.Empty
-                        nflbl.Text = String.Empty
-                        bglbl.Text = String.Empty
+                        lblTime.Text = String.Empty
+                        lblName.Text = String.Empty
+                        lblState.Text = String.Empty
                     End If
 
-                    mLabelTime(i) = nslbl
-                    mLabelName(i) = nflbl
-                    mLabelState(i) = bglbl
+                    mLabelTime(i) = lblTime
+                    mLabelName(i) = lblName
+                    mLabelState(i) = lblState
                 Else
                     Dim rw As New Web.UI.WebControls.TableRow
 
