@@ -44,7 +44,7 @@ Partial Public Class Accept
                     Dim row As GridViewRow = grdElectionList.Rows(i)
                     ' A row counts only when its selection checkbox (Controls(1) of cell 0) is
                     ' ticked and its status cell reads "投票済".
-                    If CType(row.Cells(0).Controls(1), CheckBox).Checked = True And row.Cells(1).Text = "投票済" Then
+                    If CType(row.Cells(ElectionCol.選択).Controls(1), CheckBox).Checked = True And row.Cells(ElectionCol.受付可否).Text = "投票済" Then
                         wListVote.Add(i)
                     End If
                 Next
@@ -208,7 +208,7 @@ Partial Public Class Accept
                 Dim aColor As Drawing.Color() = GetCanAcceptElectionColor(bolIsEnabled, bolIsPeriodKind, bolIsPeriodMustInput)
                 Dim strText As String = GetCanAcceptElectionText( _
                         bolIsEnabled, bolIsPeriodKind, bolIsPeriodMustInput, staElections(i).VoteState, staVoter.IsVoterEnabled, staElections(i).IsElectionEnabled)
-                grdElectionList.Rows(i).Cells(1).Text = strText
+                grdElectionList.Rows(i).Cells(ElectionCol.受付可否).Text = strText
                 grdElectionList.Rows(i).BackColor = aColor(0)
                 grdElectionList.Rows(i).ForeColor = aColor(1)
             End If
@@ -301,7 +301,7 @@ Partial Public Class Accept
         Dim bolAcceptDone As Boolean         '   受付結果
 
         '受付
-        bolLabelPrint = CBool(bolAccept And PrintLabelForm And PrintLabel)
+        bolLabelPrint = bolAccept And PrintLabelForm And PrintLabel
         bolAcceptDone = Me.Accept(bolAccept, bolLabelPrint)
         ' The display is refreshed and the after-accept step runs only when Accept reports
         ' success.
@@ -339,7 +339,7 @@ Partial Public Class Accept
         For i As Integer = 0 To Me.grdElectionList.Rows.Count - 1
             ' A ticked election that is not enabled for the day stops the check. Unticked rows are
             ' never inspected.
-            If DirectCast(Me.grdElectionList.Rows(i).Cells(0).Controls(1), CheckBox).Checked Then
+            If DirectCast(Me.grdElectionList.Rows(i).Cells(ElectionCol.選択).Controls(1), CheckBox).Checked Then
                 If ElectionState(i).ShowEnabledState = False Then
                     Dim strscript As String
                     '受付時　選挙名を選択してください。
@@ -371,7 +371,7 @@ Partial Public Class Accept
     ''' <returns>True-チェックする、False-チェックしない</returns>
     ''' <remarks></remarks>
     Private Function acceptNeedSelectElection() As Boolean
-        Return grdElectionList.Columns(0).Visible
+        Return grdElectionList.Columns(ElectionCol.選択).Visible
     End Function
 #End Region
 
@@ -450,8 +450,8 @@ Partial Public Class Accept
         'デシジョンテーブル（検索データチェック）
         If bolResult And strWhere.Length < 1 Then
             AppGlobal.Msg.Show(Me, MessageID.SEARCHINF条件未設定)
-            Dim scripta As String = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
-            System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1000", scripta, True)
+            Dim script As String = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
+            System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType, "SEARCHINF_1000", script, True)
 
             txtGender.Text = String.Empty
             bolResult = False
@@ -874,11 +874,11 @@ Partial Public Class Accept
         ' leaves the others as they were, so a disabled row ticked earlier stays ticked.
         For inti As Integer = 0 To Me.grdElectionList.Rows.Count - 1
             If Not bolChecked Then
-                DirectCast(Me.grdElectionList.Rows(inti).Cells(0).Controls(1), CheckBox).Checked = False
+                DirectCast(Me.grdElectionList.Rows(inti).Cells(ElectionCol.選択).Controls(1), CheckBox).Checked = False
             Else
                 ' staElections must have at least as many entries as the grid has rows.
                 If staElections(inti).ShowEnabledState Then    '受付可ならチェックを入れる
-                    DirectCast(Me.grdElectionList.Rows(inti).Cells(0).Controls(1), CheckBox).Checked = True
+                    DirectCast(Me.grdElectionList.Rows(inti).Cells(ElectionCol.選択).Controls(1), CheckBox).Checked = True
                 End If
             End If
         Next
@@ -900,11 +900,11 @@ Partial Public Class Accept
 
         For inti As Integer = 0 To Me.grdElectionList.Rows.Count - 1
             If Not bolChecked Then
-                DirectCast(Me.grdElectionList.Rows(inti).Cells(0).Controls(1), CheckBox).Checked = False
+                DirectCast(Me.grdElectionList.Rows(inti).Cells(ElectionCol.選択).Controls(1), CheckBox).Checked = False
             Else
                 ' ElectionState must have at least as many entries as the grid has rows.
                 If ElectionState(inti).ShowEnabledState Then    '受付可ならチェックを入れる
-                    DirectCast(Me.grdElectionList.Rows(inti).Cells(0).Controls(1), CheckBox).Checked = True
+                    DirectCast(Me.grdElectionList.Rows(inti).Cells(ElectionCol.選択).Controls(1), CheckBox).Checked = True
                 End If
             End If
         Next

@@ -185,13 +185,13 @@ Partial Public Class Accept
         Dim searchActionScript As String
         ' The confirmation runs only when the setting is on and a voter is open but not yet
         ' accepted. A missing, empty or "false" ConfirmClear cookie shows the dialog. Any other
-        ' value means the user already confirmed, so the flow jumps to Title and the search is
+        ' value means the user already confirmed, so the flow jumps to ClearConfirmed and the search is
         ' cleared.
         If AppGlobal.System.AcceptClearAttention = True AndAlso (Me.State = FormAcceptStateKind.DATA And Me.IsAccept = False) Then
             If Request.Cookies(C_CONFIRMCLEAR) Is Nothing OrElse Request.Cookies(C_CONFIRMCLEAR).Value.Length = 0 Then
 
             ElseIf Not Request.Cookies(C_CONFIRMCLEAR).Value.Equals("false") Then
-                GoTo Title
+                GoTo ClearConfirmed
             End If
             AppGlobal.Msg.Show(Me, MessageID.OTHERQUS画面消去確認F3, ACCEPT_TEXT, btnText, True)
             ActionScript = AppGlobal.Msg.mMsgScript
@@ -209,12 +209,12 @@ Partial Public Class Accept
             ' inside the dialog callback before the callback is closed again.
             ActionScript = ActionScript.Substring(0, ActionScript.LastIndexOf("});"))
             ' On OK, this sets the cookie and replays the button's own postback href, so this
-            ' handler runs a second time and takes the Title path. Cancel leaves the cookie
+            ' handler runs a second time and takes the ClearConfirmed path. Cancel leaves the cookie
             ' untouched and nothing posts back.
             ActionScript = ActionScript & "if(r===true){" & strQus & "eval($('#" & CType(sender, LinkButton).ClientID & "').attr('href'));}else{return};});"
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "QUS_4000", ActionScript, True)
             Exit Sub
-Title:
+ClearConfirmed:
             strSwitch = Request.Cookies(C_CONFIRMCLEAR).Value
             ' ClearAllCookies sets ConfirmClear back to "false", so the next clear asks again.
             If strSwitch.Equals("true") OrElse strSwitch.Equals(String.Empty) Then
@@ -491,7 +491,7 @@ Title:
                                   e As System.EventArgs) Handles btnAccept.Click
 
         Dim iMode As Integer
-        Dim bool As Boolean
+        Dim isBarcodeRead As Boolean
         If Not Request.Cookies(C_ACCEPTKIND) Is Nothing AndAlso Request.Cookies(C_ACCEPTKIND).Value.Length > 0 Then
 
             iMode = Integer.Parse(Request.Cookies(C_ACCEPTKIND).Value)
@@ -513,13 +513,13 @@ Title:
             ' a real accept. For example, with DigitNumBarcode = 8, eight keys with the last one
             ' 1.5 s ago blocks the accept and shows IMF_4005. Seven keys, or a 2 s gap, lets it
             ' through.
-            bool = mAcceptButtonKeyCount >= DigitNumBarcode And Date.Now.Subtract(mAcceptButtonKeyTime).TotalSeconds < 2
+            isBarcodeRead = mAcceptButtonKeyCount >= DigitNumBarcode And Date.Now.Subtract(mAcceptButtonKeyTime).TotalSeconds < 2
 
             ' The counter is reset before the result is used, so a blocked scan does not also
             ' block the next press.
             mAcceptButtonKeyCount = 0
 
-            If bool Then
+            If isBarcodeRead Then
                 AppGlobal.Msg.Show(Me, MessageID.OTHERINFバーコード読取受付, ACCEPT_TEXT, True)
                 ScriptManager.RegisterStartupScript(Me, Me.GetType(), "OTHERINF_4005", AppGlobal.Msg.mMsgScript, True)
 

@@ -41,7 +41,7 @@ Partial Public Class Accept
         '選択した要素の処理IDを取得するため繰返し
         For intIndex As Integer = 0 To grdElectionList.Rows.Count - 1
             '選択されていない場合次へ
-            If Not DirectCast(grdElectionList.Rows(intIndex).Cells(0).Controls(1), CheckBox).Checked Then
+            If Not DirectCast(grdElectionList.Rows(intIndex).Cells(ElectionCol.選択).Controls(1), CheckBox).Checked Then
                 Continue For
             End If
 
@@ -202,10 +202,10 @@ Partial Public Class Accept
                         Try
                             drVoteInfo = DataVoteInfo.Select(strThisSql)
                             If drVoteInfo.Length > 0 Then
-                                Dim dteCancelDay As Date = GetDate(drVoteInfo(0)("不在交付日"))
+                                Dim dteDeliveryDay As Date = GetDate(drVoteInfo(0)("不在交付日"))
                                 ' A zero date (New Date(0)) counts as no 不在交付日. Only rows with a
                                 ' delivery date get their absentee details written back.
-                                If Not dteCancelDay = New Date(0) Then
+                                If Not dteDeliveryDay = New Date(0) Then
                                     dataKeyList.Add(intIndexList(intIndex))
 
                                     '他項目クリア用SQL

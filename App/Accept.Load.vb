@@ -453,11 +453,11 @@ Partial Public Class Accept
         End If
         For ii As Integer = 0 To mElections.Count - 1
             Dim dr As DataRow = dt.NewRow
-            dr(0) = mElections(ii).Name
-            dr(1) = mVoteCountM(ii)
-            dr(2) = mVoteCountF(ii)
+            dr(VoteCol.選挙名) = mElections(ii).Name
+            dr(VoteCol.男) = mVoteCountM(ii)
+            dr(VoteCol.女) = mVoteCountF(ii)
             ' The total is the sum of the two gender counts, for example 12 + 15 = 27.
-            dr(3) = mVoteCountM(ii) + mVoteCountF(ii)
+            dr(VoteCol.計) = mVoteCountM(ii) + mVoteCountF(ii)
             dt.Rows.Add(dr)
         Next
         grdVoteList.DataSource = dt
@@ -485,7 +485,7 @@ Partial Public Class Accept
                         ' that comes right after the page's own ClientID. With a page ClientID of
                         ' 5 characters, it is the character at index 5. A ClientID too short for
                         ' that throws, which is caught and gives an empty code.
-                        WayKind = rdoWayKind.ClientID.ToString.Substring(Me.ClientID.Length, 1).ToString.Trim
+                        WayKind = rdoWayKind.ClientID.Substring(Me.ClientID.Length, 1).Trim
                         Exit For
                     End If
                 End If
@@ -532,7 +532,7 @@ Partial Public Class Accept
                 ' Cells(1) is the 受付可否 column in the layout that ShowEmptVoteList builds. The test
                 ' compares its rendered text, so moving that column or changing the label changes
                 ' these counts.
-                If row.Cells(1).Text = "投票済" Then
+                If row.Cells(ElectionCol.受付可否).Text = "投票済" Then
                     intSai += 1
                 End If
             End If
@@ -593,25 +593,25 @@ Partial Public Class Accept
     Private Sub SetVoterData(ByRef wDataList As ArrayList)
         For i As Integer = 0 To wDataList.Count - 1
             Select Case i
-                Case 0
+                Case ListNum.画面状態
                     Me.FormState = DirectCast(wDataList(i), FormAcceptStateKind)
-                Case 1
+                Case ListNum.受付可否
                     Me.ElectionState = DirectCast(wDataList(i), FormBasisAcceptBase.InfoElectionState())
-                Case 2
+                Case ListNum.投票情報
                     Me.DataVoteInfo = DirectCast(wDataList(i), DataTable)
-                Case 3
+                Case ListNum.個人番号
                     Me.KeyPersonNumber = DirectCast(wDataList(i), Long)
-                Case 4
+                Case ListNum.名簿区分
                     Me.KeyListKindCode = DirectCast(wDataList(i), String)
-                Case 5
+                Case ListNum.執行日
                     Me.KeyExecuteDay = DirectCast(wDataList(i), Date)
-                Case 6
+                Case ListNum.立会人氏名
                     Me.Def立会人氏名 = DirectCast(wDataList(i), String())
-                Case 7
+                Case ListNum.選挙人台帳
                     Me.DataVoter = DirectCast(wDataList(i), DataRow)
-                Case 8
+                Case ListNum.受付可否情報
                     Me.VoterState = DirectCast(wDataList(i), FormBasisAcceptBase.InfoVoterState)
-                Case 9  '選挙人情報を作成・選挙人台帳の個人番号を取得する。
+                Case ListNum.世帯コード  '選挙人情報を作成・選挙人台帳の個人番号を取得する。
                     Me.VoterFamilyCode = DirectCast(wDataList(i), Long)
             End Select
         Next
@@ -702,9 +702,9 @@ Partial Public Class Accept
         If Session("JournalData") IsNot Nothing Then
             Dim wJournal As ArrayList
             wJournal = DirectCast(Session("JournalData"), ArrayList)
-            Dim wlblArray As Label() = DirectCast(wJournal(4), Label())
-            Dim wlblArray0 As Label() = DirectCast(wJournal(5), Label())
-            Dim wlblArray1 As Label() = DirectCast(wJournal(6), Label())
+            Dim wlblTimeArray As Label() = DirectCast(wJournal(4), Label())
+            Dim wlblNameArray As Label() = DirectCast(wJournal(5), Label())
+            Dim wlblStateArray As Label() = DirectCast(wJournal(6), Label())
 
             For intCnt As Integer = 0 To tblJournal.Rows.Count - 1
                 ' The labels are found by ID, so the rows must use lblBasisTime, lblBasisName and
@@ -715,10 +715,10 @@ Partial Public Class Accept
 
                 ' Rows beyond the saved entries keep their current text. The arrays at indexes 4,
                 ' 5 and 6 are read with the same index, so all three must have the same length.
-                If intCnt <= wlblArray.Count - 1 Then
-                    wlblTime.Text = wlblArray(intCnt).Text
-                    wlblName.Text = wlblArray0(intCnt).Text
-                    wlblState.Text = wlblArray1(intCnt).Text
+                If intCnt <= wlblTimeArray.Count - 1 Then
+                    wlblTime.Text = wlblTimeArray(intCnt).Text
+                    wlblName.Text = wlblNameArray(intCnt).Text
+                    wlblState.Text = wlblStateArray(intCnt).Text
                 End If
             Next
         End If

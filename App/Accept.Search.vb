@@ -227,7 +227,7 @@ Partial Public Class Accept
     End Function
 
     Private Function hasAcceptInputControlValue(Optional ByVal pnlControl As Control = Nothing) As Boolean
-        Dim nDefault As Boolean = True
+        Dim bolResult As Boolean = True
 
         ' With no argument the accept panel is examined. Any control passed in must be a Panel
         ' because of the cast.
@@ -242,7 +242,7 @@ Partial Public Class Accept
             Next
         End If
 
-        Return nDefault
+        Return bolResult
     End Function
 
     Private Sub initializeControlsFromSystemSetting()
@@ -328,13 +328,13 @@ Partial Public Class Accept
             ' visible field.
             mTxtListNumberEnd = Me.txtPollsCode
 
-            intTxtBoxIdx(0) = 0
+            intTxtBoxIdx(colNum.投票区) = 0
             width = txtPollsCode.Style.Item("width")
             ' The width style must be a whole number followed by "px". A missing or other value
             ' makes this line throw.
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(0) = 1
+            intTxtBoxIdx(colNum.投票区) = 1
         End If
 
         fldExistence = Not AppGlobal.System.AcceptTextBook Is Nothing
@@ -348,11 +348,11 @@ Partial Public Class Accept
 
             mTxtListNumberEnd = Me.txtBookNum
 
-            intTxtBoxIdx(1) = 0
+            intTxtBoxIdx(colNum.簿冊) = 0
             width = txtBookNum.Style.Item("width")
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(1) = 1
+            intTxtBoxIdx(colNum.簿冊) = 1
         End If
 
         'ページ
@@ -368,11 +368,11 @@ Partial Public Class Accept
 
             mTxtListNumberEnd = Me.txtPageNum
 
-            intTxtBoxIdx(2) = 0
+            intTxtBoxIdx(colNum.ページ) = 0
             width = txtPageNum.Style.Item("width")
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(2) = 1
+            intTxtBoxIdx(colNum.ページ) = 1
         End If
 
         '行
@@ -388,11 +388,11 @@ Partial Public Class Accept
 
             mTxtListNumberEnd = Me.txtLineNum
 
-            intTxtBoxIdx(3) = 0
+            intTxtBoxIdx(colNum.行) = 0
             width = txtLineNum.Style.Item("width")
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(3) = 1
+            intTxtBoxIdx(colNum.行) = 1
         End If
 
         '性別コード
@@ -408,11 +408,11 @@ Partial Public Class Accept
 
             mTxtListNumberEnd = Me.txtGenderCode
 
-            intTxtBoxIdx(4) = 0
+            intTxtBoxIdx(colNum.性別) = 0
             width = txtGenderCode.Style.Item("width")
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(4) = 1
+            intTxtBoxIdx(colNum.性別) = 1
         End If
 
         '対象者
@@ -429,16 +429,15 @@ Partial Public Class Accept
 
             mTxtListNumberEnd = Me.txtExeDayID
 
-            intTxtBoxIdx(5) = 0
+            intTxtBoxIdx(colNum.執行ID) = 0
             width = txtExeDayID.Style.Item("width")
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(5) = 1
+            intTxtBoxIdx(colNum.執行ID) = 1
         End If
 
         '執行日
-        Dim isExistExeDay As Boolean = (AppGlobal.System.AcceptExecuteDay <> AcceptExecuteDayKind.None) AndAlso (Not AppGlobal.System.AcceptTextExecuteDay Is Nothing)
-        fldExistence = isExistExeDay
+        fldExistence = (AppGlobal.System.AcceptExecuteDay <> AcceptExecuteDayKind.None) AndAlso (Not AppGlobal.System.AcceptTextExecuteDay Is Nothing)
         initializeNumberPanelPubPartsSet(fldExistence, Me.txtExecuteDay, Me.lblExecuteDay)
         If fldExistence Then
             Me.lblExecuteDay.Text = AppGlobal.System.AcceptTextExecuteDay
@@ -451,11 +450,11 @@ Partial Public Class Accept
 
             mTxtListNumberEnd = Me.txtExecuteDay
 
-            intTxtBoxIdx(6) = 0
+            intTxtBoxIdx(colNum.執行日) = 0
             width = txtExecuteDay.Style.Item("width")
             intWidth += CInt(width.Replace("px", ""))
         Else
-            intTxtBoxIdx(6) = 1
+            intTxtBoxIdx(colNum.執行日) = 1
         End If
 
         '町名
@@ -469,10 +468,10 @@ Partial Public Class Accept
 
         If fldExistence Then
             'フォーカス移動有効
-            intTxtBoxIdx(7) = 0
+            intTxtBoxIdx(colNum.町丁目) = 0
         Else
             '無効
-            intTxtBoxIdx(7) = 1
+            intTxtBoxIdx(colNum.町丁目) = 1
         End If
 
         '（使用しない項目のテーブル項目を削除）
@@ -631,22 +630,22 @@ Partial Public Class Accept
         ' for it and the condition is non-empty.
         If bolUseSearchWhere And Not String.IsNullOrEmpty(Me.mCurrentSearchCondSqlWhere) Then useKeyInfo = False
 
-        Dim nDefault As Boolean = True
+        Dim bolResult As Boolean = True
         If useKeyInfo Then
             ' The key is incomplete if the person number is MinValue, the list kind is empty, or
             ' the execute day is the default date.
-            nDefault = Not (Me.KeyPersonNumber = Long.MinValue) And _
+            bolResult = Not (Me.KeyPersonNumber = Long.MinValue) And _
                 Not String.IsNullOrEmpty(Me.KeyListKindCode) And _
                     Not Me.KeyExecuteDay = Nothing
 
         Else
-            nDefault = Not String.IsNullOrEmpty(Me.mCurrentSearchCondSqlWhere)
+            bolResult = Not String.IsNullOrEmpty(Me.mCurrentSearchCondSqlWhere)
 
         End If
 
 
         ' An incomplete key shows an alert, returns to number entry and reports False.
-        If Not nDefault Then
+        If Not bolResult Then
             AppGlobal.Msg.Show(Me, MessageID.SEARCHINF再検索未設定)
             Dim msgScript = AppGlobal.Msg.SetAcceptAlertScript("", _
                                     AppGlobal.Msg.mMsgScript, "")
@@ -655,7 +654,7 @@ Partial Public Class Accept
             '入力画面に移る
             Me.State = FormAcceptStateKind.NODATA
 
-            Return nDefault
+            Return bolResult
         Else
             Dim sqlWhere As String
             Dim sqlOrder As String
@@ -672,8 +671,8 @@ Partial Public Class Accept
             End If
 
 
-            nDefault = Me.searchVoter(sqlWhere, sqlOrder, bolShowMemo, bolAddLog)
-            Return nDefault
+            bolResult = Me.searchVoter(sqlWhere, sqlOrder, bolShowMemo, bolAddLog)
+            Return bolResult
         End If
 
     End Function
@@ -684,7 +683,7 @@ Partial Public Class Accept
     ''' <remarks></remarks>
     Protected Sub SearchAttribute()
         ' After a successful search the accepted flag is reset in both the field and the session.
-        If Me.actionSearch(32) Then
+        If Me.actionSearch(SearchKind.選挙人属性) Then
             Me.IsAccept = False
             Me.Session.Remove("IsAccept")
         End If
@@ -699,42 +698,42 @@ Partial Public Class Accept
                                                 ByRef staVoter As FormBasisAcceptBase.InfoVoterState, _
                                                 ByRef staElections() As FormBasisAcceptBase.InfoElectionState, _
                                                 ByRef intDefaultID As Integer) As Boolean
-        Dim nDefault As Boolean = True
+        Dim bolResult As Boolean = True
         ' Each display step runs only if the previous one succeeded. A failure clears the controls
         ' again so no partial voter is left on screen.
         Me.ClearControls(isDisposeSearch)
 
         '投票用紙　選挙人番号など
-        nDefault = Me.showDataNumbers(datVoter)
+        bolResult = Me.showDataNumbers(datVoter)
 
         '選挙人氏名　住所など
-        If nDefault Then nDefault = Me.showDataPerson(datVoter)
+        If bolResult Then bolResult = Me.showDataPerson(datVoter)
 
         '選挙及び受付方法
-        If nDefault Then nDefault = Me.showDataElection(staVoter, staElections, datVoterInfo, intDefaultID)
+        If bolResult Then bolResult = Me.showDataElection(staVoter, staElections, datVoterInfo, intDefaultID)
 
         '異動事由表示
-        If nDefault Then nDefault = Me.showDataDetails(datVoter, datChanges, datTicket)
+        If bolResult Then bolResult = Me.showDataDetails(datVoter, datChanges, datTicket)
 
         '受付内容表示（チェックボッスは変化なし）
-        If nDefault Then nDefault = Me.ShowDataAccept(datVoter, datChanges, datVoterInfo, datTicket, staVoter, staElections)
+        If bolResult Then bolResult = Me.ShowDataAccept(datVoter, datChanges, datVoterInfo, datTicket, staVoter, staElections)
 
         '背景色変更
-        If nDefault Then Me.showDataBackColor(staVoter, staElections)
+        If bolResult Then Me.showDataBackColor(staVoter, staElections)
 
         ' The enabled flags are derived only after the display, so a failed display disables
         ' accepting.
-        Me.IsHasEnabledElection = nDefault AndAlso _
+        Me.IsHasEnabledElection = bolResult AndAlso _
                                     staVoter.IsVoterEnabled AndAlso _
                                     Not checkAllElectionDisenabled(staElections)
-        Me.buttonAcceptEnabled = nDefault AndAlso _
+        Me.buttonAcceptEnabled = bolResult AndAlso _
                                      Me.isCanAcceptButtonClick
 
         '失敗時
-        If Not nDefault Then Me.ClearControls(isDisposeSearch)
+        If Not bolResult Then Me.ClearControls(isDisposeSearch)
 
         '表示処理
-        Return nDefault
+        Return bolResult
     End Function
 
     ''' <summary>
@@ -755,29 +754,29 @@ Partial Public Class Accept
                                     ByRef staVoter As FormBasisAcceptBase.InfoVoterState, _
                                     ByRef staElections() As FormBasisAcceptBase.InfoElectionState) As Boolean
 
-        Dim nDefault As Boolean = MyBase.ShowDataAccept(datVoter, datChanges, datVoteInfo, datTicket, staVoter, staElections)
+        Dim bolResult As Boolean = MyBase.ShowDataAccept(datVoter, datChanges, datVoteInfo, datTicket, staVoter, staElections)
 
         Dim strAcceptCd As String = String.Empty
 
-        If nDefault Then
-            nDefault = MyBase.GetDefaultAcceptCode(datVoter, datVoteInfo, strAcceptCd)
+        If bolResult Then
+            bolResult = MyBase.GetDefaultAcceptCode(datVoter, datVoteInfo, strAcceptCd)
 
         End If
 
-        If nDefault Then
+        If bolResult Then
             For iLoop As Integer = 0 To Me.pnlWay.Controls.Count - 1
                 ' The accept code is compared with the single character of the radio's ClientID at
                 ' position Me.ClientID.Length. Only the first matching radio is checked. A
                 ' ClientID shorter than that position makes Substring throw.
                 If Me.pnlWay.Controls(iLoop).GetType Is GetType(RadioButton) AndAlso _
-                    Me.pnlWay.Controls(iLoop).ClientID.ToString.Substring(Me.ClientID.Length, 1).Equals(strAcceptCd) Then
+                    Me.pnlWay.Controls(iLoop).ClientID.Substring(Me.ClientID.Length, 1).Equals(strAcceptCd) Then
                     CType(Me.pnlWay.Controls(iLoop), RadioButton).Checked = True
                     Exit For
                 End If
             Next
         End If
 
-        Return nDefault
+        Return bolResult
     End Function
 
     Private Sub refreshShow()
@@ -802,9 +801,7 @@ Partial Public Class Accept
                                       ByRef isShowMessageBox As Boolean, ByRef bolAddLog As Boolean) As Boolean
 
         ' The short overload uses the limit, no default ID, and no family or barcode restriction.
-        Dim nDefault As Boolean = searchVoter(strSqlWhere, strSqlOrder, isShowMessageBox, bolAddLog, True, Integer.MinValue, False, False, False)
-
-        Return nDefault
+        Return searchVoter(strSqlWhere, strSqlOrder, isShowMessageBox, bolAddLog, True, Integer.MinValue, False, False, False)
     End Function
 
     ''' <summary>

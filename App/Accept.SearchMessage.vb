@@ -26,7 +26,7 @@ Partial Public Class Accept
   , ByRef isShowMessage As Boolean _
   )
 
-        Dim strトレイ未定義 As String = ACCEPT_TEXT
+        Dim str受付文言 As String = ACCEPT_TEXT
         Dim strMsg As String = String.Empty
 
         ' A restricted voter always locks the button, even when no message is shown, and no later
@@ -39,17 +39,17 @@ Partial Public Class Accept
                 Select Case staVoter.RestrictAccept
                     Case FormBasisAcceptBase.PeriodKind.受付可能端末行政区外
                         Dim strPollsNames As String = MstConstituency.GetWardNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, str受付文言, strPollsNames)
                         ' strMsg is passed back in each time, so alerts from earlier steps are
                         ' kept in the result.
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     Case FormBasisAcceptBase.PeriodKind.受付可能端末開票区外
                         Dim strPollsNames As String = MstConstituency.GetCountingNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, str受付文言, strPollsNames)
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     Case FormBasisAcceptBase.PeriodKind.受付可能開票区外
                         Dim strPollsNames() As String = MstConstituency.GetCanAcceptNames(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付場所受付不可開票区, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), strトレイ未定義, String.Join("・", strPollsNames))
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付場所受付不可開票区, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), str受付文言, String.Join("・", strPollsNames))
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                 End Select
             End If
@@ -63,7 +63,7 @@ Partial Public Class Accept
             ' If the area lookup returns False, nothing is shown and the button stays unlocked.
             If objConstituencyUser.GetVoterArea(VoterState.CodePolls, AppGlobal.DB, strVoterArea) Then
 
-                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可エリア, strトレイ未定義, strVoterArea)
+                AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可エリア, str受付文言, strVoterArea)
                 strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
 
                 mLockAcceptButton = True
@@ -98,7 +98,7 @@ Partial Public Class Accept
 
                     If isShowMessage Then
                         Dim strPollsNames As String = MstConstituency.GetWardNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, str受付文言, strPollsNames)
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -111,7 +111,7 @@ Partial Public Class Accept
                     '当日開票
                     If isShowMessage Then
                         Dim strPollsNames As String = MstConstituency.GetCountingNameFromPolls(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, strトレイ未定義, strPollsNames)
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF端末受付不可管轄区, str受付文言, strPollsNames)
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -124,7 +124,7 @@ Partial Public Class Accept
                     If isShowMessage Then
                         '選挙時
                         Dim strPollsNames() As String = MstConstituency.GetCanAcceptNames(staVoter.CodePolls)
-                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付場所受付不可開票区, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), strトレイ未定義, String.Join("・", strPollsNames))
+                        AppGlobal.Msg.Show(Me, MessageID.SEARCHINF受付場所受付不可開票区, MstConstituency.GetAcceptName(AppGlobal.Terminal.AcceptPlaceCode), str受付文言, String.Join("・", strPollsNames))
                         strMsg = AppGlobal.Msg.SetAcceptAlertScript(strMsg, AppGlobal.Msg.mMsgScript, "")
                     End If
 
@@ -199,7 +199,7 @@ Partial Public Class Accept
                 'now date
                 If FormIndexOperate.Is投票受付(Me.Index) Or
                    FormIndexOperate.Is入場券再発行(Me.Index) Or
-                   Me.Index = 400 Or
+                   Me.Index = FormIndex.不在_投票所 Or
                    FormIndexOperate.Is不在交付(Me.Index) Then
 
                     If isShowMessage Then
@@ -222,7 +222,7 @@ Partial Public Class Accept
             Dim intCurrent As Integer = DateToInteger(datNow)
             Dim intVoteDay As Integer = DateToInteger(datInput)
 
-            Dim strええっとなんでしたっけ As String = String.Empty
+            Dim str転出選挙名 As String = String.Empty
             ' The moved-voter warning needs four things: the system setting, a reception, reissue
             ' or non-return absentee screen, an enabled voter, and a move.
             Dim isShowMetingForMoved As Boolean = AppGlobal.System.AcceptMovedNoneMessage
@@ -259,18 +259,18 @@ Partial Public Class Accept
                 If isShowMetingForMoved = True AndAlso isVoterEnabled = False Then
                     Select Case INVALID_DATE_KIND
                         Case FormBasisAcceptBase.PeriodKind.県内転出
-                            strええっとなんでしたっけ = strええっとなんでしたっけ & "↓　" & staElections(electionIndex).Election.OfficialName
+                            str転出選挙名 = str転出選挙名 & "↓　" & staElections(electionIndex).Election.OfficialName
                         Case FormBasisAcceptBase.PeriodKind.国外転出
-                            strええっとなんでしたっけ = strええっとなんでしたっけ & "↓　" & staElections(electionIndex).Election.OfficialName
+                            str転出選挙名 = str転出選挙名 & "↓　" & staElections(electionIndex).Election.OfficialName
                         Case FormBasisAcceptBase.PeriodKind.県外転出
-                            strええっとなんでしたっけ = strええっとなんでしたっけ & "↓　" & staElections(electionIndex).Election.OfficialName
+                            str転出選挙名 = str転出選挙名 & "↓　" & staElections(electionIndex).Election.OfficialName
                     End Select
                 End If
             Next
             '2015/08/31 能動宣告日警告追加
-            If isShowMetingForMoved = True AndAlso Not String.IsNullOrEmpty(strええっとなんでしたっけ) Then
+            If isShowMetingForMoved = True AndAlso Not String.IsNullOrEmpty(str転出選挙名) Then
                 If isShowMessage Then
-                    AppGlobal.Msg.Show(Me, "↓" & strええっとなんでしたっけ, MessageID.PERSONINF新住所地未登録)
+                    AppGlobal.Msg.Show(Me, "↓" & str転出選挙名, MessageID.PERSONINF新住所地未登録)
                 End If
             End If
             '2015/08/31 能動宣告日警告追加

@@ -63,8 +63,8 @@ Partial Public Class Accept
                 For intColumnIndex = 0 To aryData.Length - 1
                 Next
 
-                aryData(0) = False
-                aryData(2) = staElections(intRowIndex).Election.Name
+                aryData(ElectionCol.選択) = False
+                aryData(ElectionCol.選挙名) = staElections(intRowIndex).Election.Name
 
                 ' A code with no match in the master leaves the column empty; the first match
                 ' wins.
@@ -72,7 +72,7 @@ Partial Public Class Accept
                     For intIndexR = 0 To Me.Mst受付区分コード.Length - 1
                         If staElections(intRowIndex).AcceptKind.Equals(Me.Mst受付区分コード(intIndexR).Code) Then
                             ''受付区分コード
-                            aryData(9) = Me.Mst受付区分コード(intIndexR).Text
+                            aryData(ElectionCol.受付区分) = Me.Mst受付区分コード(intIndexR).Text
                             Exit For
                         End If
                     Next
@@ -82,7 +82,7 @@ Partial Public Class Accept
                     For intIndexR = 0 To Me.Mst投票方法コード.Length - 1
                         If staElections(intRowIndex).AcceptWay.Equals(Me.Mst投票方法コード(intIndexR).Code) Then
                             '投票方法
-                            aryData(11) = Me.Mst投票方法コード(intIndexR).Text
+                            aryData(ElectionCol.投票方法) = Me.Mst投票方法コード(intIndexR).Text
                             Exit For
                         End If
                     Next
@@ -102,7 +102,7 @@ Partial Public Class Accept
                         For intIndexR = 0 To Me.Mst投票事由コード.Length - 1
                             If strCode.Equals(Me.Mst投票事由コード(intIndexR).Code) Then
                                 '投票事由
-                                aryData(10) = Me.Mst投票事由コード(intIndexR).Text
+                                aryData(ElectionCol.投票事由) = Me.Mst投票事由コード(intIndexR).Text
                                 Exit For
                             End If
                         Next
@@ -110,9 +110,9 @@ Partial Public Class Accept
 
                     '追加
                     ''投票立会人1
-                    aryData(12) = Me.GetString(aryVoteInfo(0)("投票立会人１"))
+                    aryData(ElectionCol.投票立会人1) = Me.GetString(aryVoteInfo(0)("投票立会人１"))
                     ''投票立会人2
-                    aryData(13) = Me.GetString(aryVoteInfo(0)("投票立会人２"))
+                    aryData(ElectionCol.投票立会人2) = Me.GetString(aryVoteInfo(0)("投票立会人２"))
 
                     ''代理事由
                     strCode = Me.GetString(aryVoteInfo(0)("代理事由"))
@@ -120,15 +120,15 @@ Partial Public Class Accept
                         For intIndexR = 0 To Me.Mst代理事由コード.Length - 1
                             If strCode.Equals(Me.Mst代理事由コード(intIndexR).Code) Then
                                 '代理事由
-                                aryData(14) = Me.Mst代理事由コード(intIndexR).Text
+                                aryData(ElectionCol.代理事由) = Me.Mst代理事由コード(intIndexR).Text
                                 Exit For
                             End If
                         Next
                     End If
                     ''代理補助者1
-                    aryData(15) = Me.GetString(aryVoteInfo(0)("代理補助者氏名１"))
+                    aryData(ElectionCol.代理補助者1) = Me.GetString(aryVoteInfo(0)("代理補助者氏名１"))
                     ''代理補助者2
-                    aryData(16) = Me.GetString(aryVoteInfo(0)("代理補助者氏名２"))
+                    aryData(ElectionCol.代理補助者2) = Me.GetString(aryVoteInfo(0)("代理補助者氏名２"))
 
                     ' Reset per row so a date from the previous election never carries over; only
                     ' dates later than Date.MinValue are shown.
@@ -159,7 +159,7 @@ Partial Public Class Accept
                     If Date.Compare(datDate, Date.MinValue) > 0 Then
 
                         ''交付日
-                        aryData(8) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.NORMAL)
+                        aryData(ElectionCol.交付日) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.NORMAL)
 
                     End If
 
@@ -201,9 +201,9 @@ Partial Public Class Accept
                         If staElections(intRowIndex).VoteState = VoteStateKind.当日 Then
                             ' Only kept votes show the time of day, since their date comes from
                             ' the processing timestamp.
-                            aryData(3) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd HH:mm", EraNameTextKind.NORMAL)
+                            aryData(ElectionCol.受理日時) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd HH:mm", EraNameTextKind.NORMAL)
                         Else
-                            aryData(3) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.NORMAL)
+                            aryData(ElectionCol.受理日時) = AppGlobal.Format.ToJP(datDate, "gyy/MM/dd", EraNameTextKind.NORMAL)
                         End If
 
                     End If
@@ -254,11 +254,11 @@ Partial Public Class Accept
                             '投票投票所
                             If staElections(intRowIndex).AcceptKind.Equals("02") Then
 
-                                aryData(4) = Me.GetString(aryVoteInfo(0)("投票投票所T"))
+                                aryData(ElectionCol.受付場所) = Me.GetString(aryVoteInfo(0)("投票投票所T"))
 
                             Else
 
-                                aryData(4) = Me.GetString(aryVoteInfo(0)("投票受付場所T"))
+                                aryData(ElectionCol.受付場所) = Me.GetString(aryVoteInfo(0)("投票受付場所T"))
 
                             End If
 
@@ -267,26 +267,26 @@ Partial Public Class Accept
                     ' An empty place keeps whatever column 4 already holds.
                     If String.IsNullOrEmpty(strCode) = False Then
 
-                        aryData(4) = strCode
+                        aryData(ElectionCol.受付場所) = strCode
 
                     End If
 
 
-                    ''場所名設定終了 AE115修正
+                    ''場所名設定終了
 
                 End If
 
                 ' The count arrays are read by the same index as staElections, so they are used
                 ' only when both match its length; otherwise every count column shows zero.
                 If Me.mVoteCountM.Length = staElections.Length AndAlso Me.mVoteCountF.Length = staElections.Length Then
-                    aryData(5) = Me.mVoteCountM(intRowIndex)
-                    aryData(6) = Me.mVoteCountF(intRowIndex)
+                    aryData(ElectionCol.男) = Me.mVoteCountM(intRowIndex)
+                    aryData(ElectionCol.女) = Me.mVoteCountF(intRowIndex)
                     ' Total is men plus women, e.g. 3 and 4 give 7.
-                    aryData(7) = Me.mVoteCountM(intRowIndex) + Me.mVoteCountF(intRowIndex)
+                    aryData(ElectionCol.計) = Me.mVoteCountM(intRowIndex) + Me.mVoteCountF(intRowIndex)
                 Else
-                    aryData(5) = 0
-                    aryData(6) = 0
-                    aryData(7) = 0
+                    aryData(ElectionCol.男) = 0
+                    aryData(ElectionCol.女) = 0
+                    aryData(ElectionCol.計) = 0
                 End If
 
                 dat受付一覧.Rows.Add(aryData)
@@ -334,7 +334,7 @@ Partial Public Class Accept
                             ' The check box must be the second control in the first cell, or the
                             ' cast throws. Grid rows match staElections by index because rows were
                             ' added in that order.
-                            CType(Me.grdElectionList.Rows(intRowIndex).Cells(0).Controls(1), System.Web.UI.WebControls.CheckBox).Checked = True
+                            CType(Me.grdElectionList.Rows(intRowIndex).Cells(ElectionCol.選択).Controls(1), System.Web.UI.WebControls.CheckBox).Checked = True
 
                         End If
 
@@ -358,7 +358,7 @@ Partial Public Class Accept
 
                 ''ログインID　≠　選挙..存在する場合
 
-                CType(Me.grdElectionList.Rows(intRowIndex).Cells(0).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Enabled = False
+                CType(Me.grdElectionList.Rows(intRowIndex).Cells(ElectionCol.選択).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Enabled = False
 
             End If
 

@@ -29,7 +29,7 @@ Partial Public Class Accept
         Dim DateValue As Date
         Const DateForm As String = "gyy.MM.dd"
 
-        Dim datAddress As String
+        Dim strIndent As String
         Dim datZipCode As String
         Dim datAddress1 As String
         Dim datAddress2 As String
@@ -37,7 +37,7 @@ Partial Public Class Accept
         Dim datAddressMode As Boolean
 
         '置換文字
-        Dim spaceString As String = String.Empty.PadLeft("gyy.MM.dd".Length, "*"c)
+        Dim spaceString As String = String.Empty.PadLeft(DateForm.Length, "*"c)
 
         Try
 
@@ -86,7 +86,7 @@ Partial Public Class Accept
                     ' A return entry is added only when it has a real date. A return without a
                     ' date is dropped, while a reissue without a date is still listed with the
                     ' asterisk placeholder.
-                    If DateString <> String.Empty.PadLeft("gyy.MM.dd".Length, "*"c) Then
+                    If DateString <> String.Empty.PadLeft(DateForm.Length, "*"c) Then
                         listState.Add(String.Concat(DateString, " 返戻(", sGengou, ")"))
                     End If
                 End If
@@ -222,17 +222,17 @@ Partial Public Class Accept
                                 If CHANGE_CODE_SHOW_MOVEADDRESS(i2) = GetInteger(datChanges.Rows(i1).Item("異動事由コード")) Then
                                     ' The heading line is indented by one space and the detail
                                     ' lines by two, so they read as part of the row above.
-                                    datAddress = " "
-                                    listState.Add(String.Concat(datAddress, "(異動先)"))
-                                    datAddress &= " "
+                                    strIndent = " "
+                                    listState.Add(String.Concat(strIndent, "(異動先)"))
+                                    strIndent &= " "
                                     If datZipCode.Length > 0 Then
-                                        listState.Add(String.Concat(datAddress, "〒", datZipCode))
+                                        listState.Add(String.Concat(strIndent, "〒", datZipCode))
                                     End If
                                     If datAddress1.Length > 0 Then
-                                        listState.Add(String.Concat(datAddress, datAddress1))
+                                        listState.Add(String.Concat(strIndent, datAddress1))
                                     End If
                                     If datAddress2.Length > 0 Then
-                                        listState.Add(String.Concat(datAddress, datAddress2))
+                                        listState.Add(String.Concat(strIndent, datAddress2))
                                     End If
                                     ' Clearing the flag means the destination address is listed
                                     ' only once, under the first matching row, even if later rows

@@ -28,7 +28,7 @@ Partial Public Class Accept
         mDefaultKeyListKindCode = strListKindCode
         mDefaultKeyExecuteDay = datExecuteDay
 
-        Me.Index = 200
+        Me.Index = FormIndex.当日_投票
         Me.ThemaSubBackColor = System.Drawing.ColorTranslator.FromHtml(THEMACOLOR)
     End Sub
 
@@ -75,14 +75,14 @@ Partial Public Class Accept
             ' With fewer than two columns, the getter returns an empty string and the setter is
             ' ignored.
             If Me.grdElectionList IsNot Nothing AndAlso Me.grdElectionList.Columns.Count > 1 Then
-                Return Me.grdElectionList.Columns(1).HeaderText
+                Return Me.grdElectionList.Columns(ElectionCol.受付可否).HeaderText
             Else
                 Return String.Empty
             End If
         End Get
         Set(ByVal value As String)
             If Me.grdElectionList IsNot Nothing AndAlso Me.grdElectionList.Columns.Count > 1 Then
-                Me.grdElectionList.Columns(1).HeaderText = value
+                Me.grdElectionList.Columns(ElectionCol.受付可否).HeaderText = value
             End If
 
         End Set
@@ -136,7 +136,7 @@ Partial Public Class Accept
                 For Each Row In grdElectionList.Rows
                     ' Assumes the CheckBox is control index 1 of cell 0. A different template
                     ' layout makes this index or cast throw instead of returning False.
-                    If (Row.Cells(0).Controls IsNot Nothing AndAlso CType(Row.Cells(0).Controls(1), CheckBox).Checked = True) Then
+                    If (Row.Cells(ElectionCol.選択).Controls IsNot Nothing AndAlso CType(Row.Cells(ElectionCol.選択).Controls(1), CheckBox).Checked = True) Then
                         Return True
                     End If
                 Next
@@ -149,8 +149,8 @@ Partial Public Class Accept
         Get
             ' Whether column 0 is visible decides whether elections must be ticked. With no
             ' columns, selection is treated as not needed.
-            If (grdElectionList.Columns.Count > 0 AndAlso grdElectionList.Columns(0) IsNot Nothing) Then
-                Return grdElectionList.Columns(0).Visible
+            If (grdElectionList.Columns.Count > 0 AndAlso grdElectionList.Columns(ElectionCol.選択) IsNot Nothing) Then
+                Return grdElectionList.Columns(ElectionCol.選択).Visible
             Else
                 Return False
             End If
@@ -309,7 +309,7 @@ Partial Public Class Accept
                     ' Only rows that are ticked and whose column 1 text is exactly "投票済" count.
                     ' Any other text in that cell, even with extra spaces, does not count as
                     ' voted.
-                    If (gridRow.Cells(1).Text = "投票済") Then
+                    If (gridRow.Cells(ElectionCol.受付可否).Text = "投票済") Then
                         VotedCount += 1
                     End If
                 End If

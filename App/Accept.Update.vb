@@ -5,7 +5,7 @@ Partial Public Class Accept
     ''' <summary>有権者名を表示します。</summary>
     Private Function showDataPerson( _
             ByRef datVoter As System.Data.DataRow) As Boolean
-        Dim r As Boolean = True
+        Dim bolResult As Boolean = True
 
         Try
 
@@ -98,13 +98,13 @@ Partial Public Class Accept
             ' The error is shown and the function returns False. ClearConditionKanjisimeiSex below
             ' still runs on both paths.
             ShowErrorBox(AppGlobal.User, "検索結果の表示中にエラーが発生しました。", ex)
-            r = False
+            bolResult = False
         End Try
 
         '氏名チェック用
         ClearConditionKanjisimeiSex()
 
-        Return r
+        Return bolResult
     End Function
 
 #Region "受付ボタンの点滅処理"
@@ -189,23 +189,23 @@ Partial Public Class Accept
             strInput = Me.traceActionLog_GetInputDataString(isGetInput)
             ' Log text is joined with CRLF. It stays Nothing when there is neither action nor
             ' input text.
-            Dim log1 As String = Nothing
+            Dim strLog As String = Nothing
             If (String.IsNullOrEmpty(strAction) = False) Then
-                If (String.IsNullOrEmpty(log1)) Then
-                    log1 = strAction
+                If (String.IsNullOrEmpty(strLog)) Then
+                    strLog = strAction
                 Else
-                    log1 = log1 & vbCrLf & strAction
+                    strLog = strLog & vbCrLf & strAction
                 End If
             End If
             If (String.IsNullOrEmpty(strInput) = False) Then
-                If (String.IsNullOrEmpty(log1)) Then
-                    log1 = strInput
+                If (String.IsNullOrEmpty(strLog)) Then
+                    strLog = strInput
                 Else
-                    log1 = log1 & vbCrLf & strInput
+                    strLog = strLog & vbCrLf & strInput
                 End If
             End If
 
-            Me.OutputFormActionLog(AppGlobal.User, strTitle, log1)
+            Me.OutputFormActionLog(AppGlobal.User, strTitle, strLog)
 
         End If
 
@@ -317,12 +317,12 @@ Partial Public Class Accept
 
                 For Each grwVoteElection As System.Web.UI.WebControls.GridViewRow In Me.grdElectionList.Rows
                     ' Cell 2 holds the election name and cell 1 its value.
-                    strName = grwVoteElection.Cells.Item(2).Text
-                    strValue = grwVoteElection.Cells.Item(1).Text
+                    strName = grwVoteElection.Cells.Item(ElectionCol.選挙名).Text
+                    strValue = grwVoteElection.Cells.Item(ElectionCol.受付可否).Text
                     If (isNeedElectionSelect) Then
                         Dim strSelectOnOff As String = "選択なし"
-                        If (grwVoteElection.Cells.Item(0).Controls(1) IsNot Nothing) Then
-                            If DirectCast(grwVoteElection.Cells.Item(0).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Checked Then
+                        If (grwVoteElection.Cells.Item(ElectionCol.選択).Controls(1) IsNot Nothing) Then
+                            If DirectCast(grwVoteElection.Cells.Item(ElectionCol.選択).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Checked Then
                                 strSelectOnOff = "選択あり"
                             End If
                         End If
@@ -375,14 +375,14 @@ Partial Public Class Accept
                 Return False
             End If
 
-            Dim r As Boolean = True
+            Dim bolResult As Boolean = True
 
             Dim altCheckedElectionIndex As New System.Collections.ArrayList
 
             For i As Integer = 0 To Me.grdElectionList.Rows.Count - 1
                 ' The checkbox is expected at Controls(1) of the first cell. If the template
                 ' changes, this index must change too, or the cast fails.
-                If DirectCast(Me.grdElectionList.Rows(i).Cells(0).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Checked Then
+                If DirectCast(Me.grdElectionList.Rows(i).Cells(ElectionCol.選択).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Checked Then
                     'チェックされている行
 
                     'チェックされている選挙の投票情報があるか検査します。
@@ -399,13 +399,13 @@ Partial Public Class Accept
                         If assignedVoteInfo.Length < 1 Then
                             '選択されている選挙の投票情報がない場合、この選挙は処理されません。
                             AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
-                            r = False
+                            bolResult = False
                         End If
 
                         Dim keepVoteWay As String
 
 
-                        If r Then
+                        If bolResult Then
                             ' Only the first uncancelled vote record for the election is checked.
                             ' Its 投票方法 must be exactly "3", so only records already marked as
                             ' proxy votes can get proxy details here.
@@ -413,11 +413,11 @@ Partial Public Class Accept
                             If Not (keepVoteWay.Equals("3")) Then
                                 '投票方法が「3」でない投票情報は処理できません。
                                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
-                                r = False
+                                bolResult = False
                             End If
                         End If
 
-                        If r Then
+                        If bolResult Then
                             altCheckedElectionIndex.Add(i)
                         End If
 
@@ -426,12 +426,12 @@ Partial Public Class Accept
 
                     Catch ex As Exception
                         ShowErrorBox(AppGlobal.User, "投票情報の確認中にエラーが発生しました。", ex, filter)
-                        r = False
+                        bolResult = False
                     End Try
 
                     ' The first failing election stops the scan. Nothing is updated yet, so no
                     ' election in the selection is written.
-                    If Not r Then
+                    If Not bolResult Then
                         Exit For
                     End If
 
@@ -441,12 +441,12 @@ Partial Public Class Accept
 
             ' At least one checked election with a valid proxy record is required. An empty
             ' selection is reported with the same message as a bad one.
-            If r AndAlso altCheckedElectionIndex.Count < 1 Then
+            If bolResult AndAlso altCheckedElectionIndex.Count < 1 Then
                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF代理投票済未選択)
-                r = False
+                bolResult = False
             End If
 
-            If r Then
+            If bolResult Then
                 ' The proxy fields are reset before AcceptGetDeputy. If all three are still
                 ' Nothing afterwards, no proxy input was given, and the update is abandoned.
                 ' DeputyName always has two elements (indexes 0 and 1).
@@ -456,17 +456,17 @@ Partial Public Class Accept
                     Me.DeputyName(i) = Nothing
                 Next
 
-                r = Me.AcceptGetDeputy(Me, "3", False)
+                bolResult = Me.AcceptGetDeputy(Me, "3", False)
                 ' The message script is registered whatever AcceptGetDeputy returned.
                 ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPT_2204", AppGlobal.Msg.mMsgScript, True)
 
                 If Me.DeputyCode Is Nothing AndAlso _
                         Me.DeputyName(0) Is Nothing AndAlso Me.DeputyName(1) Is Nothing Then
-                    r = False
+                    bolResult = False
                 End If
             End If
 
-            If r Then
+            If bolResult Then
                 '対象となる選挙への投票情報に対する変更内容
 
                 '選挙関連です。
@@ -508,7 +508,7 @@ Partial Public Class Accept
                 End If
 
                 '受付データ更新
-                r = Me.AcceptUpdateData(altCheckedElectionIndex, _
+                bolResult = Me.AcceptUpdateData(altCheckedElectionIndex, _
                         altSqlVoteInfo, altSqlVoteInfoSet)
                 altSqlVoteInfo.Clear()
                 altSqlVoteInfoSet.Clear()
@@ -521,18 +521,18 @@ Partial Public Class Accept
             altCheckedElectionIndex.Clear()
             altCheckedElectionIndex = Nothing
 
-            If r Then
-                Dim jvaidcontrol As String = GetFocusControl()
+            If bolResult Then
+                Dim strFocusControlId As String = GetFocusControl()
 
                 Call AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF受付完了代理)
                 ' The message script's closing "});" is rewritten to add a callback that focuses
                 ' the returned control when the dialog result is true. If the script lacks that
                 ' exact text, nothing is replaced and no focus is set, but
                 ' SetUnLockScreen('lockid') is still appended, so the screen is always unlocked.
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2011", AppGlobal.Msg.mMsgScript.Replace("});", "},function(r){if (r == true) {$('#" + jvaidcontrol + "').focus();}});") + "SetUnLockScreen('lockid');", True)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType, "ACCEPTINF_2011", AppGlobal.Msg.mMsgScript.Replace("});", "},function(r){if (r == true) {$('#" + strFocusControlId + "').focus();}});") + "SetUnLockScreen('lockid');", True)
             End If
 
-            Return r
+            Return bolResult
 
         End If
     End Function
@@ -560,12 +560,12 @@ Partial Public Class Accept
                 Return False
             End If
 
-            Dim r As Boolean = True
+            Dim bolResult As Boolean = True
 
             Dim altCheckedElectionIndex As New System.Collections.ArrayList
 
             For i As Integer = 0 To Me.grdElectionList.Rows.Count - 1
-                If DirectCast(Me.grdElectionList.Rows(i).Cells(0).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Checked Then
+                If DirectCast(Me.grdElectionList.Rows(i).Cells(ElectionCol.選択).Controls(1), Global.System.Web.UI.WebControls.CheckBox).Checked Then
                     'チェックされている行
 
                     'チェックされている選挙の投票情報があるか検査します。
@@ -581,10 +581,10 @@ Partial Public Class Accept
                             '選択されている選挙の投票情報がない場合、この選挙は処理されません。
                             AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消投票未実行)
 
-                            r = False
+                            bolResult = False
                         End If
 
-                        If r Then
+                        If bolResult Then
                             altCheckedElectionIndex.Add(i)
                         End If
 
@@ -593,10 +593,10 @@ Partial Public Class Accept
 
                     Catch ex As Exception
                         ShowErrorBox(AppGlobal.User, "投票情報の確認中にエラーが発生しました。", ex, filter)
-                        r = False
+                        bolResult = False
                     End Try
 
-                    If Not r Then
+                    If Not bolResult Then
                         Exit For
                     End If
 
@@ -604,14 +604,14 @@ Partial Public Class Accept
 
             Next
 
-            If r AndAlso altCheckedElectionIndex.Count < 1 Then
+            If bolResult AndAlso altCheckedElectionIndex.Count < 1 Then
 
                 AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF取消投票未実行)
 
-                r = False
+                bolResult = False
             End If
 
-            If r Then
+            If bolResult Then
                 '対象となる選挙への投票情報に対する変更内容
 
                 '選挙関連です。
@@ -649,15 +649,15 @@ Partial Public Class Accept
 
 
                 ' An empty list is passed, so this update sets nothing through the third argument.
-                Dim AcceptcheckedElectionIndex As New System.Collections.ArrayList
+                Dim altSqlVoteInfoWhere As New System.Collections.ArrayList
 
                 '受付データ更新
-                r = Me.AcceptUpdateData(altCheckedElectionIndex, _
-                        altSqlVoteInfo, AcceptcheckedElectionIndex)
+                bolResult = Me.AcceptUpdateData(altCheckedElectionIndex, _
+                        altSqlVoteInfo, altSqlVoteInfoWhere)
                 altSqlVoteInfo.Clear()
-                AcceptcheckedElectionIndex.Clear()
+                altSqlVoteInfoWhere.Clear()
                 altSqlVoteInfo = Nothing
-                AcceptcheckedElectionIndex = Nothing
+                altSqlVoteInfoWhere = Nothing
 
             End If
 
@@ -666,11 +666,11 @@ Partial Public Class Accept
 
 
 
-            If r Then
+            If bolResult Then
                 Me.ShowInformationBox(Me, "投票情報を更新しました。")
             End If
 
-            If r Then
+            If bolResult Then
                 '受付済みとしてIsAcceptを設定し、セッションに保存する。
 
                 IsAccept = True
@@ -682,7 +682,7 @@ Partial Public Class Accept
                 SetDefaultSearchFocus()
             End If
 
-            Return r
+            Return bolResult
 
         End If
     End Function

@@ -53,7 +53,7 @@ Partial Public Class Accept
         End If
 
         '投票入力の場合、前画面で検索していれば、検索しなおし
-        If Me.State = 1 Then
+        If Me.State = FormAcceptStateKind.NODATA Then
             If Session.Item("VoterData") IsNot Nothing Then
                 If mCurrentSearchCondSqlWhere IsNot Nothing AndAlso mCurrentSearchCondSqlOrder IsNot Nothing Then
                     If mCurrentSearchCondSqlWhere.Length > 0 OrElse mCurrentSearchCondSqlOrder.Length > 0 Then  '前画面で検索している
@@ -80,7 +80,7 @@ Partial Public Class Accept
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Protected Sub AcceptInputControl_Changed(ByVal sender As Object, ByVal e As EventArgs)
-        If Me.State <> 2 Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             Exit Sub
         End If
 
@@ -120,7 +120,7 @@ Partial Public Class Accept
     ''' <remarks></remarks>
     Private Sub TxtAcceptCheckDay_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        If Me.State <> 2 Then
+        If Me.State <> FormAcceptStateKind.DATA Then
             Exit Sub
         End If
     End Sub
@@ -166,7 +166,7 @@ Partial Public Class Accept
             '２２５０警告制御追加
 
             Dim strScript As String
-            AppGlobal.Msg.Show(Me, 2250)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF選挙未選択)
             strScript = AppGlobal.Msg.mMsgScript
             strScript = strScript.Replace("function(r) {}", "function(r) {" + "$('#" + Me.Session("SELECT_TEXTBOX_ID").ToString() + "')" & ".focus();" & "}")
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ACCEPTINF_2250", strScript, True)
@@ -224,7 +224,7 @@ Partial Public Class Accept
             If txtNameKanji.Visible = False Then
                 NameKanji = Me.lblNameKanji.Text
             Else
-                NameKanji = CType(Me.txtNameKanji.Text, String)
+                NameKanji = Me.txtNameKanji.Text
             End If
 
             mFormJournal.AddItem(Me.KeyPersonNumber, Me.KeyListKindCode, Me.KeyExecuteDay, Me.NowDateTime, NameKanji, mAcceptText, Me.tblJournal, mLstJournalData, False)
@@ -254,13 +254,13 @@ Partial Public Class Accept
         Dim blnTran As Boolean
 
         '拒否理由
-        Dim delReasonCode As String = Nothing
+        Dim rejectReasonCode As String = Nothing
 
         '名簿対照・投票チェックBox選択チェック
         If (mCheckListBefore = False And mAcceptVoteBefore = False) Then
 
             ' ２３０２警告制御追加
-            AppGlobal.Msg.Show(Me, 2302)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF当日不可端末)
             strScript = AppGlobal.Msg.mMsgScript
             strScript = strScript.Replace("function(r) {}", "function(r) {" + strFocused + "}")
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ACCEPTINF_2302", strScript, True)
@@ -280,7 +280,7 @@ Partial Public Class Accept
         '年齢制限チェック
         If Not Me.CheckReachAge(intIndexList, dteAcceptDay, True) Then
             ' ２３０４警告制御追加
-            AppGlobal.Msg.Show(Me, 2304)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF当日不可選挙選択)
             strScript = AppGlobal.Msg.mMsgScript
             strScript = strScript.Replace("function(r) {}", "function(r) {" + strFocused + "}")
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ACCEPTINF_2304", strScript, True)
@@ -295,14 +295,14 @@ Partial Public Class Accept
                 '拒否理由が入っているかチェックする
                 Dim mReasonCode As New Hashtable  '拒否
                 Dim jsSerializer As Script.Serialization.JavaScriptSerializer = New Script.Serialization.JavaScriptSerializer()
-                For dblCnt As Integer = 0 To Mst拒否理由コード.Length - 1
-                    mReasonCode.Add(Mst拒否理由コード(dblCnt).Code, Mst拒否理由コード(dblCnt).ItemText)
+                For intCnt As Integer = 0 To Mst拒否理由コード.Length - 1
+                    mReasonCode.Add(Mst拒否理由コード(intCnt).Code, Mst拒否理由コード(intCnt).ItemText)
                 Next
 
                 Dim jsonREJECTLIST As String = jsSerializer.Serialize(mReasonCode)
 
                 If Me.Request.Cookies(C_REJECTINFO) Is Nothing OrElse Me.Request.Cookies(C_REJECTINFO).Value.Equals("false") Then
-                    AppGlobal.Msg.Show(Me, 2054)
+                    AppGlobal.Msg.Show(Me, MessageID.ACCEPTQUS拒否実施)
                     strScript = AppGlobal.Msg.mMsgScript
                     strScript = strScript.Replace("function(r) {}", "function(r) {if (r == false) {" + "$('#" + Me.Session("SELECT_TEXTBOX_ID").ToString() + "').focus();}}")
 
@@ -330,12 +330,12 @@ Partial Public Class Accept
 
                         Me.Response.Cookies(C_REJECTINFO).Value = "false"
 
-                        delReasonCode = _value
+                        rejectReasonCode = _value
                     End If
                 End If
             Else
                 ' ２３０３警告制御追加
-                AppGlobal.Msg.Show(Me, 2303)
+                AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF当日拒否不可端末)
                 strScript = AppGlobal.Msg.mMsgScript
                 strScript = strScript.Replace("function(r) {}", "function(r) {" + strFocused + "}")
                 ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ACCEPTINF_2303", strScript, True)
@@ -359,7 +359,7 @@ Partial Public Class Accept
         End If
 
 
-        If Not bolAccept AndAlso delReasonCode Is Nothing Then
+        If Not bolAccept AndAlso rejectReasonCode Is Nothing Then
             '拒否理由が入力されていない
             Return False
         End If
@@ -440,7 +440,7 @@ Partial Public Class Accept
             '拒否の場合
             If bolAccept = False Then
                 '拒否理由
-                alSqlFieldList.Add(New String() {"拒否理由", Me.GetSqlStringValue(delReasonCode)})
+                alSqlFieldList.Add(New String() {"拒否理由", Me.GetSqlStringValue(rejectReasonCode)})
             End If
             '不在受理日
             alSqlFieldList.Add(New String() {"不在受理日", "NULL"})
@@ -465,7 +465,7 @@ Partial Public Class Accept
 
         '完了メッセージ
         If blnTran AndAlso AppGlobal.System.AcceptAfterMsg Then
-            AppGlobal.Msg.Show(Me, 2002)
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF受付完了当日)
             Dim strScriptMsg As String = AppGlobal.Msg.SetAcceptAlertScript("", AppGlobal.Msg.mMsgScript, "")
             ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ACCEPTINF_2002", strScriptMsg, True)
         End If

@@ -259,10 +259,10 @@ Public Class AcceptSelectList
             Dim font As New System.Drawing.Font(personal, 10, FontStyle.Regular)
             If personal IsNot Nothing Then
                 ' 漢字氏名と現住所の文字０のフォントを交互タイプに変更
-                grdVoter.Columns(4).ItemStyle.Font.Name = font.Name
-                grdVoter.Columns(4).ItemStyle.Font.Size = CInt(font.Size)
-                grdVoter.Columns(7).ItemStyle.Font.Name = font.Name
-                grdVoter.Columns(7).ItemStyle.Font.Size = CInt(font.Size)
+                grdVoter.Columns(grdCol.漢字氏名).ItemStyle.Font.Name = font.Name
+                grdVoter.Columns(grdCol.漢字氏名).ItemStyle.Font.Size = CInt(font.Size)
+                grdVoter.Columns(grdCol.現住所).ItemStyle.Font.Name = font.Name
+                grdVoter.Columns(grdCol.現住所).ItemStyle.Font.Size = CInt(font.Size)
 
                 Font_Family = font.Name
                 Font_Size = CInt(font.Size)
@@ -313,7 +313,7 @@ Public Class AcceptSelectList
                 ' 1, so a null second row shows the others as No 1 and 3.
                 If Not IsDBNull(mDataRows(i).Item("名簿区分")) Then
                     ReDim row(grdVoter.Columns.Count - 1)
-                    row(1) = GetString(mDataRows(i).Item("名簿区分T"))
+                    row(grdCol.名簿区分) = GetString(mDataRows(i).Item("名簿区分T"))
                 End If
 
                 If row IsNot Nothing Then
@@ -355,7 +355,7 @@ Public Class AcceptSelectList
                         row(n) &= GetString(mDataRows(i).Item("行番号"))
                     End If
 
-                    row(2) = GetString(mDataRows(i).Item("選挙人属性T"))               'grdColとCodeItemとの対応取とるのが面倒(2択)
+                    row(grdCol.選挙人属性) = GetString(mDataRows(i).Item("選挙人属性T"))               'grdColとCodeItemとの対応取とるのが面倒(2択)
                     row(grdCol.漢字氏名) = GetString(mDataRows(i).Item("漢字氏名"))
                     row(grdCol.生年月日) = GetDateIntJP(mDataRows(i).Item("生年月日"))
 
@@ -376,22 +376,22 @@ Public Class AcceptSelectList
                         End If
                     End If
 
-                    Dim strCoord1 As String
-                    Dim strCoord2 As String
+                    Dim strAddress1 As String
+                    Dim strAddress2 As String
 
                     n = grdCol.現住所
 
                     '現住所調整
                     '現住所の有り無しは、別処理で実施するため
                     '現住所のnullは、空白で埋める
-                    strCoord1 = GetString(mDataRows(i).Item("現住所１")).Trim
-                    strCoord2 = GetString(mDataRows(i).Item("現住所２")).Trim
-                    If strCoord1.Length > 0 And strCoord2.Length > 0 Then
-                        row(n) = strCoord1 + "　" + strCoord2
-                    ElseIf strCoord1.Length > 0 Then
-                        row(n) = strCoord1
+                    strAddress1 = GetString(mDataRows(i).Item("現住所１")).Trim
+                    strAddress2 = GetString(mDataRows(i).Item("現住所２")).Trim
+                    If strAddress1.Length > 0 And strAddress2.Length > 0 Then
+                        row(n) = strAddress1 + "　" + strAddress2
+                    ElseIf strAddress1.Length > 0 Then
+                        row(n) = strAddress1
                     Else
-                        row(n) = strCoord2
+                        row(n) = strAddress2
                     End If
 
                     '----個人番号----

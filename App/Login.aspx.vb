@@ -312,7 +312,7 @@ Partial Public Class Login
         Dim lErr As MessageDialogErrorException
 
         ' 画面からログインIDの取り出し
-        lLoginID = Server.HtmlEncode(CType(txtLoginID.Text.Trim(), String))
+        lLoginID = Server.HtmlEncode(txtLoginID.Text.Trim())
 
         If lLoginID.Length < 1 Then
             ShowErrorBox(Nothing, "ログインＩＤを入力してください。")
