@@ -31,13 +31,13 @@ namespace ASP
 
         public void Application_OnBeginRequest(object sender, EventArgs e)
         {
-            System.String sRequestedPage = "";
+            System.String sLoginFilePath = "";
             System.String sLoginPage = "";
 
-            sRequestedPage = Request.ApplicationPath.TrimEnd('/')+"/Login.aspx";
+            sLoginFilePath = Request.ApplicationPath.TrimEnd('/')+"/Login.aspx";
             sLoginPage = Request.ApplicationPath.TrimEnd('/')+"/Login.aspx";
 
-            if (Request.FilePath != sRequestedPage)
+            if (Request.FilePath != sLoginFilePath)
             {
                 if (Request.UrlReferrer == null)
                 {
@@ -83,8 +83,7 @@ namespace __ASP
 
         public static object Create_ASP_global_asax()
         {
-            object instance = new ASP.global_asax();
-            return instance;
+            return new ASP.global_asax();
         }
     }
 }

@@ -243,16 +243,13 @@ Partial Class SettingUserAccount
     Private Function GetData_Area() As DataTable
 
         Dim sql As StringBuilder
-        Dim DT As DataTable = Nothing
 
         sql = New StringBuilder
         sql.Append("SELECT [c_skey] AS [エリアコード], [c_data] AS [エリア名称] FROM [SENCOM]")
         sql.Append(" WHERE [c_id] = 'W8' AND [c_key] = '2'")
         sql.Append(" ORDER BY [c_skey]")
 
-        DT = AppGlobal.DB.GetDataTable(sql.ToString)
-
-        Return DT
+        Return AppGlobal.DB.GetDataTable(sql.ToString)
 
     End Function
 
@@ -264,7 +261,6 @@ Partial Class SettingUserAccount
     Private Function GetData_User() As DataTable
 
         Dim sql As StringBuilder
-        Dim DT As DataTable = Nothing
 
         sql = New StringBuilder
         sql.Append("SELECT [c_skey] AS [番号], [c_data] AS [ユーザーID],")
@@ -274,9 +270,7 @@ Partial Class SettingUserAccount
         sql.Append(" WHERE [c_id] = 'W8' AND [c_key] = '0'")
         sql.Append(" ORDER BY CONVERT(int, [c_skey])")
 
-        DT = AppGlobal.DB.GetDataTable(sql.ToString)
-
-        Return DT
+        Return AppGlobal.DB.GetDataTable(sql.ToString)
 
     End Function
 
@@ -288,16 +282,13 @@ Partial Class SettingUserAccount
     Private Function GetData_Place() As DataTable
 
         Dim sql As StringBuilder
-        Dim DT As DataTable = Nothing
 
         sql = New StringBuilder
         sql.Append("SELECT [c_skey] AS [場所ID], [c_data] AS [場所名], [c_ad1] AS [エリアコード] FROM [SENCOM]")
         sql.Append(" WHERE [c_id] = 'W8' AND [c_key] = '1'")
         sql.Append(" ORDER BY [c_skey]")
 
-        DT = AppGlobal.DB.GetDataTable(sql.ToString)
-
-        Return DT
+        Return AppGlobal.DB.GetDataTable(sql.ToString)
 
     End Function
 
@@ -309,14 +300,11 @@ Partial Class SettingUserAccount
     Private Function GetDefaultUserData() As DataTable
 
         Dim sql As StringBuilder
-        Dim DT As DataTable = Nothing
 
         sql = New StringBuilder
         sql.Append("SELECT ROW_NUMBER() OVER(ORDER BY [ID]) AS [番号], [ID], [パスワード], [グループ] FROM [ユーザー情報]")
         sql.Append(" ORDER BY [ID]")
-        DT = AppGlobal.DB.GetDataTable(sql.ToString)
-
-        Return DT
+        Return AppGlobal.DB.GetDataTable(sql.ToString)
 
     End Function
 
@@ -328,14 +316,11 @@ Partial Class SettingUserAccount
     Private Function GetDefaultPlaceData() As DataTable
 
         Dim sql As StringBuilder
-        Dim DT As DataTable = Nothing
 
         sql = New StringBuilder
         sql.Append("SELECT [投票区コード], [投票区名], '0' AS [全市] FROM [投票区情報]")
         sql.Append(" ORDER BY [投票区コード]")
-        DT = AppGlobal.DB.GetDataTable(sql.ToString)
-
-        Return DT
+        Return AppGlobal.DB.GetDataTable(sql.ToString)
 
     End Function
 
@@ -1133,7 +1118,6 @@ Partial Class SettingUserAccount
 
         Dim sql As String = String.Empty
         Dim DT As DataTable = Nothing
-        Dim DR As DataRow
         Dim err As MessageDialogErrorException = Nothing
 
         sql = "SELECT TOP 1 " & AppGlobal.DB.GetServerNowSql & " AS [現在日時] FROM SENCOM;"
@@ -1142,8 +1126,7 @@ Partial Class SettingUserAccount
 
             DT = AppGlobal.DB.GetDataTable(sql)
             If DT.Rows.Count > 0 Then
-                DR = DT.Rows(0)
-                GetServerDate = GetDate(DR("現在日時"))
+                GetServerDate = GetDate(DT.Rows(0)("現在日時"))
             Else
                 GetServerDate = Now.Date
             End If

@@ -595,14 +595,11 @@ Partial Class VoteStateList
 
             'TurnoutGV TurnoutRateGV の列は右詰めとする
             For col As Integer = 3 To pDGV.Columns.Count - 1
-                Dim TurnoutGV As String = "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & row0 & """).css({'text-align':'right'});"
-                gScript_0 += TurnoutGV
+                gScript_0 += "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & row0 & """).css({'text-align':'right'});"
 
-                Dim TurnoutRateGV As String = "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & row1 & """).css({'text-align':'right'});"
-                gScript_1 += TurnoutRateGV
+                gScript_1 += "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & row1 & """).css({'text-align':'right'});"
 
-                Dim TotalGV As String = "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & row2 & """).css({'text-align':'right', 'background-color': 'Yellow'});"
-                gScript_2 += TotalGV
+                gScript_2 += "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & row2 & """).css({'text-align':'right', 'background-color': 'Yellow'});"
             Next
 
             ' Together with Next, this steps three rows at a time, one district per pass; three
@@ -618,8 +615,7 @@ Partial Class VoteStateList
 
         'TotalTurnoutGV　,TotalTurnoutRateGV の列は右詰めとする
         For col As Integer = 3 To pDGV.Columns.Count - 1
-            Dim TotalGV As String = "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & rowcout & """).css({'text-align':'right', 'background-color': 'Yellow'});"
-            gScript_3 += TotalGV
+            gScript_3 += "$(""div.g_Cl.g_Cl" & col & " div.g_C.g_BR.g_R" & rowcout & """).css({'text-align':'right', 'background-color': 'Yellow'});"
         Next
 
 
@@ -957,14 +953,14 @@ Partial Class VoteStateList
 
 
         If CmbPollsPlace.SelectedIndex < 0 Then
-            AppGlobal.Msg.Show(Me, 2256, "投票区")
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF項目未指定, "投票区")
             Page.ClientScript.RegisterStartupScript(Me.GetType(), "keyLoginID", AppGlobal.Msg.mMsgScript, True)
             CmbPollsPlace.Focus()
             Return
         End If
 
         If CmbElection.SelectedIndex < 0 Then
-            AppGlobal.Msg.Show(Me, 2256, "選挙名")
+            AppGlobal.Msg.Show(Me, MessageID.ACCEPTINF項目未指定, "選挙名")
             Page.ClientScript.RegisterStartupScript(Me.GetType(), "keyLoginID", AppGlobal.Msg.mMsgScript, True)
             CmbElection.Focus()
             Return
@@ -1006,7 +1002,6 @@ Partial Class VoteStateList
 #End Region
 
     Private Function GetDataField() As String()
-        Dim dataFields() As String
         Dim fld As String = String.Empty
 
         For i As Integer = 0 To TurnoutGV.Columns.Count - 1
@@ -1020,8 +1015,7 @@ Partial Class VoteStateList
 
         fld = fld.TrimEnd(","c)
 
-        dataFields = fld.Split(","c)
-        Return dataFields
+        Return fld.Split(","c)
     End Function
 
     Private Sub SetGridCssScript()
@@ -1034,13 +1028,13 @@ Partial Class VoteStateList
         TurnoutRateGV.HeaderRow.TableSection = TableRowSection.TableHeader
         SetGridCss(TurnoutGV)
         Dim script_0 As String = "setTimeout(changebackcolor_0, 25);function changebackcolor_0() {" + gScript_0 + "}"
-        Dim script As String = "setTimeout(changebackcolor_1, 25);function changebackcolor_1() {" + gScript_1 + "}"
-        Dim script_1 As String = "setTimeout(changebackcolor_2, 25);function changebackcolor_2() {" + gScript_2 + "}"
-        Dim script_2 As String = "setTimeout(changebackcolor_3, 25);function changebackcolor_3() {" + gScript_3 + "}"
+        Dim script_1 As String = "setTimeout(changebackcolor_1, 25);function changebackcolor_1() {" + gScript_1 + "}"
+        Dim script_2 As String = "setTimeout(changebackcolor_2, 25);function changebackcolor_2() {" + gScript_2 + "}"
+        Dim script_3 As String = "setTimeout(changebackcolor_3, 25);function changebackcolor_3() {" + gScript_3 + "}"
         Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_0", script_0, True)
-        Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_1", script, True)
-        Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_2", script_1, True)
-        Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_3", script_2, True)
+        Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_1", script_1, True)
+        Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_2", script_2, True)
+        Page.ClientScript.RegisterStartupScript(Me.GetType(), "SetColor_3", script_3, True)
     End Sub
 
     Private Sub SetPollsInfo(ByVal pPollName As String, ByVal pPollCode As String)

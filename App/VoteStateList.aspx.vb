@@ -1202,14 +1202,12 @@ Partial Public Class VoteStateList
     ''' names, one per grid column.
     ''' </summary>
     Private Function GetDataField() As String()
-        Dim pRet() As String
         Dim strDataField As String = String.Empty
 
         For nC As Integer = 0 To TurnoutGV.Columns.Count - 1
-            Dim pRow As DataControlField = TurnoutGV.Columns(nC)
             ' Every column must be a BoundField; DirectCast throws on any other field type rather
             ' than giving Nothing.
-            Dim pBoundField As BoundField = DirectCast(pRow, BoundField)
+            Dim pBoundField As BoundField = DirectCast(TurnoutGV.Columns(nC), BoundField)
 
             If pBoundField IsNot Nothing Then
                 strDataField = strDataField + pBoundField.DataField + ","
@@ -1218,9 +1216,7 @@ Partial Public Class VoteStateList
 
         strDataField = strDataField.TrimEnd(","c)
 
-        pRet = strDataField.Split(","c)
-
-        Return pRet
+        Return strDataField.Split(","c)
     End Function
     Private Sub SetGridCssScript()
         ' Both grids must be built before SetGridCss, which counts their rows, and before

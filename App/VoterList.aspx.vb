@@ -316,7 +316,7 @@ Partial Public Class VoterList
         Else
             ' On postback the label text is taken from the hidden field, which holds the place
             ' name. btnResult_Click saves this same hidden value.
-            Me._lbl_tok_0.Text = CType(Me._hdn_tok_0.Value, String)
+            Me._lbl_tok_0.Text = Me._hdn_tok_0.Value
         End If
     End Sub
 
@@ -628,7 +628,7 @@ Partial Public Class VoterList
             ' there. Example: boxes 0 and 5 checked give " IN ('7','2','6')".
             TokenJYOKEN3 = " IN ('7',"
             For i2 = 0 To 5
-                Select Case CType(i2, Short)
+                Select Case i2
                     Case 0
                         If Me.Chk_fuzai_0.Checked = True Then
                             TokenJYOKEN3 = TokenJYOKEN3 & "'2',"
@@ -809,7 +809,7 @@ Partial Public Class VoterList
             ' the same mapping, so both must change together.
             TokenJYOKEN3 = " IN ('7',"
             For i2 = 0 To 5
-                Select Case CType(i2, Short)
+                Select Case i2
                     Case 0
                         If Me.Chk_fuzai_0.Checked = True Then
                             TokenJYOKEN3 = TokenJYOKEN3 & "'2',"
@@ -920,19 +920,19 @@ Partial Public Class VoterList
                 iStart = 0
             End If
             If Trim(Me._i_junjo_1.Text) <> "" Then
-                If Val(Me._i_junjo_1.Text) > CType(dt.Rows.Count - 1, Integer) Then
-                    MaxRec = CType(dt.Rows.Count - 1, Integer)
+                If Val(Me._i_junjo_1.Text) > dt.Rows.Count - 1 Then
+                    MaxRec = dt.Rows.Count - 1
                 ElseIf Val(Me._i_junjo_0.Text) >= 1 Then
                     MaxRec = CInt(Val(Me._i_junjo_1.Text) - 1)
                 Else
                     MaxRec = CInt(Val(Me._i_junjo_1.Text))
                 End If
             Else
-                MaxRec = CType(dt.Rows.Count - 1, Integer)
+                MaxRec = dt.Rows.Count - 1
             End If
         Else
             iStart = 0
-            MaxRec = CType(dt.Rows.Count - 1, Integer)
+            MaxRec = dt.Rows.Count - 1
         End If
 
         i2 = 1
@@ -1002,7 +1002,7 @@ Partial Public Class VoterList
             If Me._optTime_0.Checked = True Then
                 mDataRow("受付順位") = i2
             ElseIf Me._optTime_1.Checked = True Then
-                mDataRow("受付順位") = CType(i + 1, Integer)
+                mDataRow("受付順位") = i + 1
             End If
 
             '条件を変えたので　ここもちょっと変え
@@ -1194,7 +1194,7 @@ M_Nexti:
         ' code that is not found leaves a full-width space.
         dt = AppGlobal.DB.GetDataTable(sSQL)
         If dt.Rows.Count > 0 Then
-            ReDim FLGARRAY(CType(dt.Rows.Count - 1, Integer), 1)
+            ReDim FLGARRAY(dt.Rows.Count - 1, 1)
             For i = 0 To CType(dt.Rows.Count - 1, Short)
                 FLGARRAY(i, 0) = dt.Rows(i).Item("c_key").ToString
                 FLGARRAY(i, 1) = dt.Rows(i).Item("c_data").ToString
@@ -1205,7 +1205,7 @@ M_Nexti:
         sSQL = "SELECT * FROM 投票方法マスタ ORDER BY c_key;"
         dt = AppGlobal.DB.GetDataTable(sSQL)
         If dt.Rows.Count > 0 Then
-            ReDim TOUHYOUARRAY(CType(dt.Rows.Count - 1, Integer), 1)
+            ReDim TOUHYOUARRAY(dt.Rows.Count - 1, 1)
             For i = 0 To CType(dt.Rows.Count - 1, Short)
                 TOUHYOUARRAY(i, 0) = dt.Rows(i).Item("c_key").ToString
                 TOUHYOUARRAY(i, 1) = dt.Rows(i).Item("c_data").ToString
@@ -1216,7 +1216,7 @@ M_Nexti:
         sSQL = "SELECT * FROM 受付区分マスタ ORDER BY c_key;"
         dt = AppGlobal.DB.GetDataTable(sSQL)
         If dt.Rows.Count > 0 Then
-            ReDim UKETSUKEARRAY(CType(dt.Rows.Count - 1, Integer), 1)
+            ReDim UKETSUKEARRAY(dt.Rows.Count - 1, 1)
             For i = 0 To CType(dt.Rows.Count - 1, Short)
                 UKETSUKEARRAY(i, 0) = dt.Rows(i).Item("c_key").ToString
                 UKETSUKEARRAY(i, 1) = dt.Rows(i).Item("c_data").ToString
@@ -1246,7 +1246,7 @@ M_Nexti:
             ' the comma never leaves "IN )".
             TokenJYOKEN3 = " IN ('7',"
             For i1 = 0 To 5
-                Select Case CType(i1, Short)
+                Select Case i1
                     Case 0
                         If Me.Chk_fuzai_0.Checked = True Then
                             TokenJYOKEN3 = TokenJYOKEN3 & "'2',"
@@ -1548,7 +1548,7 @@ M_NEXI:
                     Session("OutputKind") = 1
                 End If
                 If mDataTable IsNot Nothing Then
-                    If CType(mDataTable.Rows.Count, Integer) > 0 Then
+                    If mDataTable.Rows.Count > 0 Then
                         Session("ResultDataTable") = mDataTable
                     End If
                 End If
@@ -1558,7 +1558,7 @@ M_NEXI:
                 errorNo = 4
                 Session("OutputKind") = 2
                 If mDataTable IsNot Nothing Then
-                    If CType(mDataTable.Rows.Count, Integer) > 0 Then
+                    If mDataTable.Rows.Count > 0 Then
                         Session("ResultDataTable") = mDataTable
                     End If
                 End If

@@ -158,8 +158,8 @@ Public Class VoterListResult
 
                             ' Element 3 must be an Integer array with at least two items, or the
                             ' cast or index throws. Item 1 is the sort choice.
-                            Dim listCnt As ArrayList = DirectCast(Session("VoterListSetting"), ArrayList)
-                            Dim intSettingData() As Integer = CType(listCnt(3), Integer())
+                            Dim settingList As ArrayList = DirectCast(Session("VoterListSetting"), ArrayList)
+                            Dim intSettingData() As Integer = CType(settingList(3), Integer())
 
                             mSortNo = intSettingData(1)
 
@@ -193,7 +193,7 @@ Public Class VoterListResult
         ' The personal font always uses size 10 points, so Font_Size becomes 10. Without it,
         ' Font_Size stays at 16.
         If Not GetFontFamilyForPersonal() Is Nothing Then
-            personalFamily = CType(GetFontFamilyForPersonal(), System.Drawing.FontFamily)
+            personalFamily = GetFontFamilyForPersonal()
 
             Dim personalFont As Font = New Font(personalFamily, 10, FontStyle.Regular)   '文字フォント
 

@@ -11,9 +11,7 @@ namespace My
             [global::System.Diagnostics.DebuggerHidden()]
             get
             {
-                global::My.MyComputer objectValue = default(global::My.MyComputer);
-                objectValue = global::My.MyProject.m_ComputerObjectProvider.GetInstance;
-                return objectValue;
+                return global::My.MyProject.m_ComputerObjectProvider.GetInstance;
             }
         }
 
@@ -23,9 +21,7 @@ namespace My
             [global::System.Diagnostics.DebuggerHidden()]
             get
             {
-                global::Microsoft.VisualBasic.ApplicationServices.WebUser objectValue = default(global::Microsoft.VisualBasic.ApplicationServices.WebUser);
-                objectValue = global::My.MyProject.m_UserObjectProvider.GetInstance;
-                return objectValue;
+                return global::My.MyProject.m_UserObjectProvider.GetInstance;
             }
         }
 
@@ -65,9 +61,7 @@ namespace My
             [global::System.Diagnostics.DebuggerHidden()]
             get
             {
-                global::Microsoft.VisualBasic.Logging.AspLog objectValue = default(global::Microsoft.VisualBasic.Logging.AspLog);
-                objectValue = global::My.MyProject.m_LogObjectProvider.GetInstance;
-                return objectValue;
+                return global::My.MyProject.m_LogObjectProvider.GetInstance;
             }
         }
 
