@@ -8,7 +8,7 @@ Public Class AcceptActionHost
 End Class
 
 ''' <summary>
-''' Accept.aspx's actions (issue 6) over HTTP as a browser posts them. A confirmation works as the page's dialog does
+''' Accept.aspx's actions over HTTP as a browser posts them. A confirmation works as the page's dialog does
 ''' on OK: the first post only asks; the test then sets the cookie the dialog's callback sets and posts the button again.
 ''' </summary>
 Public Class AcceptActionTests
@@ -28,8 +28,8 @@ Public Class AcceptActionTests
     End Function
 
     Private Shared Function Search(ByVal web As WebSession, ByVal roll As String) As String
-        Dim n As String() = roll.Split("-"c)
-        Return web.Post("btnSearch", New Dictionary(Of String, String) From {{"txtPollsCode", n(0)}, {"txtBookNum", n(1)}, {"txtPageNum", n(2)}, {"txtLineNum", n(3)}, {"txtNameKana", ""}, {"txtBirthday", ""}})
+        Dim parts As String() = roll.Split("-"c)
+        Return web.Post("btnSearch", New Dictionary(Of String, String) From {{"txtPollsCode", parts(0)}, {"txtBookNum", parts(1)}, {"txtPageNum", parts(2)}, {"txtLineNum", parts(3)}, {"txtNameKana", ""}, {"txtBirthday", ""}})
     End Function
 
     ''' <summary>The check boxes of the given grdElectionList rows (0: 市長選挙, 1: 市議会議員選挙), ticked.</summary>

@@ -7,7 +7,7 @@ Public Class AcceptHost
     End Sub
 End Class
 
-''' <summary>Accept.aspx's search jobs (issue 5), over HTTP as a browser posts them: 検索 is a LinkButton postback with no key cookies.</summary>
+''' <summary>Accept.aspx's search jobs, over HTTP as a browser posts them: 検索 is a LinkButton postback with no key cookies.</summary>
 Public Class AcceptSearchTests
     Implements IClassFixture(Of AcceptHost)
 

@@ -4,7 +4,7 @@ Public Class SettingsHost : Inherits AppHost
     End Sub
 End Class
 
-''' <summary>The account settings pages' jobs (issue 7), over HTTP: CSV export and import of users, places and areas, log out, the two empty pages.</summary>
+''' <summary>The account settings pages' jobs, over HTTP: CSV export and import of users, places and areas, log out, the two empty pages.</summary>
 Public Class SettingsTests
     Implements IClassFixture(Of SettingsHost)
 

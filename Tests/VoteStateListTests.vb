@@ -8,7 +8,7 @@ Public Class VoteStateListHost
 End Class
 
 ''' <summary>
-''' The VoteStateList page's jobs (issue 9), over HTTP on Tests/Data/votestate.sql: turnout per reporting time (10:00,
+''' The VoteStateList page's jobs, over HTTP on Tests/Data/votestate.sql: turnout per reporting time (10:00,
 ''' 12:00, 15:00, 20:00) or summed up to each, for one district or 全市, in TurnoutGV (electors, votes) and
 ''' TurnoutRateGV (rates). A row reads label|electors|day total|10:00|12:00|15:00|20:00. The grids rest on these rules,
 ''' each met by a record of the data: a slot takes votes from the previous time up to before its own (203 at 12:00

@@ -8,7 +8,7 @@ Public Class VoterListHost
 End Class
 
 ''' <summary>
-''' VoterList and VoterListResult (issue 8) over HTTP, as user1 of place 001 on voterlist.sql: the lists by name
+''' VoterList and VoterListResult over HTTP, as user1 of place 001 on voterlist.sql: the lists by name
 ''' order and by reception order, their messages, and the Back buttons; then the rules the lists are built by.
 ''' </summary>
 Public Class VoterListTests

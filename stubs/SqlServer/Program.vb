@@ -12,19 +12,19 @@ Public Module Program
         Dim runs As New List(Of String)
         Dim i = 0
         While i < args.Length
-            Dim a = args(i)
+            Dim arg = args(i)
             Dim value = If(i + 1 < args.Length, args(i + 1), Nothing)
-            Select Case a
+            Select Case arg
                 Case "--port" : port = Integer.Parse(value) : i += 1
                 Case "--db" : dbFile = value : i += 1
                 Case "--schema" : schema = value : i += 1
                 Case "--run" : runs.Add(value) : i += 1
                 Case "--verbose" : Verbose = True
                 Case Else
-                    Console.Error.WriteLine("unknown argument: " & a)
+                    Console.Error.WriteLine("unknown argument: " & arg)
                     Return Usage()
             End Select
-            If value Is Nothing AndAlso a <> "--verbose" Then Return Usage()
+            If value Is Nothing AndAlso arg <> "--verbose" Then Return Usage()
             i += 1
         End While
         If dbFile Is Nothing Then Return Usage()
