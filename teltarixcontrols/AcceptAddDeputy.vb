@@ -100,13 +100,13 @@ Partial Public Class AcceptAddDeputy
                             For j As Integer = 0 To work1.Count() - 1
 
                                 Dim newName1 As String = DirectCast(work1(j), String)
-                                If newName1.Equals(Me.GetString(tblDeputy.Rows(i)("代理補助者氏名１"))) Then
+                                If newName1 <> "" AndAlso newName1.Equals(Me.GetString(tblDeputy.Rows(i)("代理補助者氏名１"))) Then
                                     blnFind = False
                                     Exit For
                                 End If
                                 '比較用代理補助者氏名２と、一致する文字列があるか確認する
                                 Dim newName2 As String = DirectCast(work2(j), String)
-                                If newName2.Equals(Me.GetString(tblDeputy.Rows(i)("代理補助者氏名２"))) Then
+                                If newName2 <> "" AndAlso newName2.Equals(Me.GetString(tblDeputy.Rows(i)("代理補助者氏名２"))) Then
                                     blnFind = False
                                     Exit For
                                 End If
@@ -114,12 +114,10 @@ Partial Public Class AcceptAddDeputy
                             Next
 
                             If blnFind Then
-                                ' Empty names are not stored, so blank assistants never appear in
-                                ' the list.
-                                If Me.GetString(tblDeputy.Rows(i)("代理補助者氏名１")) <> "" Then
+                                ' Rows with both names empty are not stored, so blank assistants
+                                ' never appear in the list.
+                                If Me.GetString(tblDeputy.Rows(i)("代理補助者氏名１")) <> "" OrElse Me.GetString(tblDeputy.Rows(i)("代理補助者氏名２")) <> "" Then
                                     work1.Add(Me.GetString(tblDeputy.Rows(i)("代理補助者氏名１")))
-                                End If
-                                If Me.GetString(tblDeputy.Rows(i)("代理補助者氏名２")) <> "" Then
                                     work2.Add(Me.GetString(tblDeputy.Rows(i)("代理補助者氏名２")))
                                 End If
                             End If
@@ -157,7 +155,7 @@ Partial Public Class AcceptAddDeputy
                 End If
 
             Catch ex As Exception
-
+                Me.ShowErrorBox(AppGlobal.User, "代理補助者情報の取得中にエラーが発生しました。", New ExceptionDbSelect(ex.Message, ex), String.Empty)
             End Try
 
         End If
