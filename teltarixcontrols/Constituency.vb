@@ -610,7 +610,7 @@ Public Class Constituency
                                      "[投票区名]AS[c_data]," & _
                                      "[開票区コード]AS[c_swk]," & _
                                      "[開設時間帯]AS[c_ad]," & _
-                                     "([住所]+','+[電話番号]+','+[FAX番号])AS[c_seki]," & _
+                                     "(ISNULL([住所],'')+','+ISNULL([電話番号],'')+','+ISNULL([FAX番号],''))AS[c_seki]," & _
                                      "[投票所名]AS[c_ad2]" & _
                                      " FROM " & strNames(TableNames.投票区情報) & ";"
                         Case OldMasters.受付場所マスタ
@@ -788,6 +788,7 @@ Public Class Constituency
 
             If errNow Is Nothing Then
                 Try
+                    Dim lstWardCodes As New ArrayList
                     For row As Integer = 0 To datWard.Rows.Count - 1
                         Dim datRow As DataRow = datWard.Rows(row)
 
@@ -795,9 +796,8 @@ Public Class Constituency
                         Dim strNameWard As String = getString(datRow("行政区名"))
                         Dim strNameChair As String = getString(datRow("選挙管理委員長名"))
 
-                        ' Counting rows with no ward code are not copied. Each ward code must
-                        ' appear on only one counting row, because a repeat inserts the same 行政区情報
-                        ' key twice and the primary key rejects it, rolling everything back.
+                        ' Counting rows with no ward code are not copied. A ward code repeated on
+                        ' several counting rows is inserted into 行政区情報 once, from its first row.
                         If Not String.IsNullOrEmpty(strCodeWard) Then
 
                             For i As Integer = 0 To strNames.Length - 1
@@ -809,14 +809,17 @@ Public Class Constituency
                                 Select Case i
                                     Case TableNames.行政区情報
 
-                                        datCol.Add("行政区コード")
-                                        datVal.Add(strCodeWard)
-                                        datCol.Add("行政区名")
-                                        datVal.Add(strNameWard)
-                                        datCol.Add("選挙管理委員長名")
-                                        datVal.Add(strNameChair)
-                                        datCol.Add("検索時背景色")
-                                        datVal.Add(Integer.MinValue)
+                                        If Not lstWardCodes.Contains(strCodeWard) Then
+                                            lstWardCodes.Add(strCodeWard)
+                                            datCol.Add("行政区コード")
+                                            datVal.Add(strCodeWard)
+                                            datCol.Add("行政区名")
+                                            datVal.Add(strNameWard)
+                                            datCol.Add("選挙管理委員長名")
+                                            datVal.Add(strNameChair)
+                                            datCol.Add("検索時背景色")
+                                            datVal.Add(Integer.MinValue)
+                                        End If
 
                                     Case TableNames.行政区内開票区情報
 
@@ -1730,8 +1733,8 @@ Public Class Constituency
 
         Dim strName As String = String.Empty
         Dim flgExist As Boolean
-        For i As Integer = 0 To mListConstituency.Count - 1
-            With DirectCast(mListConstituency(i), ConstituencyInfo)
+        For i As Integer = 0 To lst.Count - 1
+            With DirectCast(lst(i), ConstituencyInfo)
                 flgExist = False
                 For ctg As Integer = 0 To .Counting.Count - 1
                     With DirectCast(.Counting(ctg), CountingInfo)
@@ -2693,6 +2696,8 @@ Public Class Constituency
             Next
         Next
         mListWard.Clear()
+
+        mListTerminal.Clear()
 
         mCodeDigitNumConstituency = 0
         mCodeDigitNumCounting = 0
