@@ -89,7 +89,7 @@ Public Class ConstituencyUser
             Catch expError As System.Exception
                 expDbConnect = New ExceptionDbSelect(expError.Message, expError)
             Finally
-                If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
+                If dataTable1 Is Nothing = False Then dataTable1.Dispose() : dataTable1 = Nothing
             End Try
         End If
         'NOTE END エリアコードから地区名が取得する
@@ -141,6 +141,7 @@ Public Class ConstituencyUser
         Dim dataTable As DataTable = Nothing
         Try
             dataTable = AppGlobal.DB.GetDataTable(strSQL)
+            mAllPollsCode = Nothing : mAllPollsName = Nothing
             For i As Integer = 0 To dataTable.Rows.Count - 1
                 ' Arrays grow to i+1 on every row, so after the loop their length equals the row
                 ' count.
@@ -151,6 +152,8 @@ Public Class ConstituencyUser
             bRet = True
         Catch expError As System.Exception
             pException = New ExceptionCommon("投票所情報の取得中にエラーが発生しました。", expError)
+            If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
+        Finally
             If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
         End Try
         Return bRet
@@ -175,6 +178,7 @@ Public Class ConstituencyUser
         Catch expError As System.Exception
             Dim expMsg As New ExceptionCommon("投票所情報の取得中にエラーが発生しました。", expError)
             If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
+            Throw expMsg
         End Try
         Return pollsName
     End Function
@@ -189,8 +193,8 @@ Public Class ConstituencyUser
     End Function
 
     ''' <summary>
-    ''' Returns the internal array itself, not a copy. It stays Nothing until GetAllPollsInfo has
-    ''' loaded at least one row.
+    ''' Returns the internal array itself, not a copy. It is Nothing until GetAllPollsInfo has
+    ''' loaded at least one row, and again after a load that found none.
     ''' </summary>
     Public ReadOnly Property ArrAllPollsCode() As String()
         Get
