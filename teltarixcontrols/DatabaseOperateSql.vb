@@ -153,6 +153,7 @@ Friend Class DatabaseOperateSql
         ' The previous shared connection is released first, so only one is ever held.
         DestroyConnection()
         Connetion = New SqlConnection(bldBuilder.ConnectionString)
+        mConnectionString = New SqlConnectionStringBuilder(bldBuilder.ConnectionString)
     End Sub
 
     ''' <summary>
