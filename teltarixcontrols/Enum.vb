@@ -347,10 +347,10 @@ Public Enum MessageID As Short
     ACCEPTQUS期日前対象不在実施 = 2109
     ACCEPTINF再発行不可 = 2150
     ACCEPTINF再発行不可処理日 = 2151
-    ACCEPTQUS期日前再発行のみ = 2052
-    ACCEPTINF期日前再発行のみ = 2053
-    ACCEPTQUS当日再発行のみ = 2054
-    ACCEPTINF当日再発行のみ = 2055
+    ACCEPTQUS期日前再発行のみ = 2152
+    ACCEPTINF期日前再発行のみ = 2153
+    ACCEPTQUS当日再発行のみ = 2154
+    ACCEPTINF当日再発行のみ = 2155
     ACCEPTQUS本日外受付 = 2200
     ACCEPTINF本日外受付当日 = 2201
     ACCEPTQUS立会人未設定受付 = 2202
