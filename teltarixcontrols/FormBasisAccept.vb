@@ -963,7 +963,7 @@ Public Class FormBasisAccept
             Next
         End If
         strSet = strSet & " AND [投票情報].[取消日時] IS NULL"
-        strSet = strSet & " AND [投票情報].[UpdateUser]=" & GetSqlStringValue(GetString(objOldUser))
+        strSet = strSet & " AND [投票情報].[UpdateUser]" & If(IsDBNull(objOldUser), " IS NULL", "=" & GetSqlStringValue(GetString(objOldUser)))
         strSet = strSet & ";"
         Return strSet
     End Function
@@ -1199,7 +1199,7 @@ Public Class FormBasisAccept
 
                             Case VoteStateKind.受理
                                 datValueBuf1 = Me.GetDate(datSelect(0)("不在受理日"))
-                                datValueBuf2 = Me.GetDate(datSelect(0)("不在交付処理日時"))
+                                datValueBuf2 = Me.GetDate(datSelect(0)("不在受理処理日時"))
                                 strValueBuf2 = Me.GetString(datSelect(0)("不在受理場所"))
 
                         End Select
