@@ -1617,13 +1617,17 @@ Public Class FormBasisAcceptBase
 
         Dim datDate As Date = Date.MinValue
         If AppGlobal.Format.TryParseDate(strDate, datDate) Then
-            ' Adding a day, then the months, then taking the day back maps a month end onto the
-            ' target month's end. For 20240131 plus one month the steps are 2024-02-01, 2024-03-01
-            ' and back to 2024-02-29, giving 20240229. A mid-month date just moves by whole
+            ' For a month end, adding a day, then the months, then taking the day back maps it onto
+            ' the target month's end. For 20240131 plus one month the steps are 2024-02-01, 2024-03-01
+            ' and back to 2024-02-29, giving 20240229. Any other date just moves by whole
             ' months: 20240115 plus 3 gives 20240415.
-            datDate = datDate.AddDays(1)
-            datDate = datDate.AddMonths(intMonth)
-            datDate = datDate.AddDays(-1)
+            If datDate.Day = Date.DaysInMonth(datDate.Year, datDate.Month) Then
+                datDate = datDate.AddDays(1)
+                datDate = datDate.AddMonths(intMonth)
+                datDate = datDate.AddDays(-1)
+            Else
+                datDate = datDate.AddMonths(intMonth)
+            End If
             Return Me.DateToInteger(datDate)
         End If
 
@@ -1631,8 +1635,8 @@ Public Class FormBasisAcceptBase
         ' it is and the months are carried into the year by twelves. For 20241115 plus 3 the month
         ' becomes 14, which is one year and month 2, giving 20250215.
         intM += intMonth
-        Dim intYY As Integer = intM \ 12
-        intM = intM Mod 12
+        Dim intYY As Integer = (intM - 1) \ 12
+        intM = (intM - 1) Mod 12 + 1
 
         Return (intY + intYY) * 10000 + intM * 100 + intD
     End Function
@@ -2620,7 +2624,7 @@ Public Class FormBasisAcceptBase
             Dim bolAddColumn As Boolean = True
             If Not bolAllwaysAdd Then
                 For j As Integer = 0 To datVoteInfo.Columns.Count - 1
-                    If datVoteInfo.Columns(j).Namespace.Equals(strNameColumn) Then
+                    If datVoteInfo.Columns(j).ColumnName.Equals(strNameColumn) Then
                         bolAddColumn = False
                     End If
                 Next
