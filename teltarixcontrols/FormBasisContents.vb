@@ -438,7 +438,7 @@ Partial Public Class FormBasisContents
 
         'カナのみの検索
         '文字列を半角カナ化し、タブを消す
-        strSearchKana = StrConv(txtNameKana.Text, VbStrConv.Narrow Or VbStrConv.Katakana, 0).Replace(vbTab, vbNullChar).Trim
+        strSearchKana = StrConv(txtNameKana.Text, VbStrConv.Narrow Or VbStrConv.Katakana, 0).Replace(vbTab, String.Empty).Trim
         intSearchKana = 0
         If strSearchKana.Length > 0 Then
             ' A '?' at both ends gives mode -1, a leading '?' gives mode 1, and a trailing or
@@ -471,7 +471,7 @@ Partial Public Class FormBasisContents
         strNameKanji = String.Empty
         intSearchKanji = 0
         If txtNameKanji IsNot Nothing Then
-            strNameKanji = txtNameKanji.Text.Replace(vbTab, vbNullChar).Trim()
+            strNameKanji = txtNameKanji.Text.Replace(vbTab, String.Empty).Trim()
             If strNameKanji.Length > 0 Then
                 ' Same '?' rules as the kana term.
                 If strNameKanji.Chars(0) = "?"c And strNameKanji.Chars(strNameKanji.Length - 1) = "?"c Then
