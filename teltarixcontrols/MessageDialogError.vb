@@ -29,8 +29,9 @@ Partial Public Class MessageDialogError
         If strLogDirectoryPath Is Nothing Then
             strLogDirectoryPath = String.Empty
         End If
-        Dim dirClass As System.IO.DirectoryInfo = New DirectoryInfo(strLogDirectoryPath)
+        Dim dirClass As System.IO.DirectoryInfo = Nothing
         Try
+            dirClass = New DirectoryInfo(strLogDirectoryPath)
             If Not dirClass.Exists Then
                 dirClass.Create()
             End If
@@ -318,7 +319,7 @@ Partial Public Class MessageDialogError
                     objLogText.SqlCmdParameterName(cntP) = mMessageDbCommand.Parameters(cntP).ParameterName
                     ' Parameters are copied in command order, so name and value arrays share the
                     ' same index.
-                    objLogText.SqlCmdParameterValue(cntP) = mMessageDbCommand.Parameters(cntP).Value.ToString()
+                    objLogText.SqlCmdParameterValue(cntP) = Convert.ToString(mMessageDbCommand.Parameters(cntP).Value)
                 Next
             End If
         End If
