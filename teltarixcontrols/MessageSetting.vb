@@ -283,6 +283,10 @@ Public Class MessageSetting
         ' two focus calls. Only the default session-based focus callback is stripped, because the
         ' pSetFocus override is applied after this step.
         strScript = strScript.Replace(",function(r){" + strfocus + "}", String.Empty)
+        ' An empty callback left by showMessage is dropped from either script so that the chained
+        ' dialog or the focus call takes its place.
+        strScript = strScript.Replace(", function(r) {});", ");")
+        strCallBack = strCallBack.Replace(", function(r) {});", ");")
 
         If Not String.IsNullOrEmpty(pSetFocus) Then
             strfocus = pSetFocus
