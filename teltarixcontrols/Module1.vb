@@ -42,6 +42,7 @@ Public Module Module1
     ''' 汎用マスタ
     ''' </summary>
     Private mIDOID() As String
+    Private mIDOKBN As ElectionListKind
 
     ''' <summary>
     ''' LIKE区キーワードの取得
@@ -1014,9 +1015,10 @@ Public Module Module1
                 Case Else
                     If Mid(strErrNo, 1, 1) = "S" Then
                         austr = ErrorToString(Val(Mid(strErrNo, 2, Len(strErrNo) - 2)))
+                    Else
+                        ' Any other code not listed returns a run of question marks followed by the code.
+                        austr = "???????????????????" & strErrNo
                     End If
-                    ' A code not listed returns a run of question marks followed by the code.
-                    austr = "???????????????????" & strErrNo
             End Select
 
             Return austr
@@ -1154,16 +1156,16 @@ Public Module Module1
 
         Bsum = 0
         For No = 1 To 12
-            If No Mod 2 = 1 Then
+            If No Mod 2 = 0 Then
                 chk = 3
             Else
                 chk = 1
             End If
-            Bsum = Bsum + CShort(Mid(Code, No, 1)) * 3
+            Bsum = Bsum + CShort(Mid(Code, No, 1)) * chk
         Next
 
         Bsum = Bsum Mod 10
-        LastNO = CStr(10 - (Bsum))
+        LastNO = CStr((10 - (Bsum)) Mod 10)
 
         ' The computed value is appended to Code, and the caller sees the longer string.
         Code = Code & LastNO
@@ -1172,7 +1174,7 @@ Public Module Module1
             BCode = True
             Exit Function
         End If
-        If Right(Code, 1) = LastNO Then
+        If Mid(Code, 13, 1) = LastNO Then
             BCode = True
             Exit Function
         End If
@@ -1191,7 +1193,7 @@ Public Module Module1
         ' the date alone in the fixed "ggg yy年 MM月 dd日" form.
         Select Case opt
             Case 0
-                Return AppGlobal.Format.ToJP(Today, AppGlobal.System.PrtDateFormat, EraNameTextKind.UPPER) & Format(Now, " hh:mm:ss")
+                Return AppGlobal.Format.ToJP(Today, AppGlobal.System.PrtDateFormat, EraNameTextKind.UPPER) & Format(Now, " HH:mm:ss")
             Case Else
                 Return AppGlobal.Format.ToJP(Today, "ggg yy年 MM月 dd日", EraNameTextKind.UPPER)
         End Select
@@ -1324,10 +1326,10 @@ Public Module Module1
         Dim sTmp() As String
         Dim i As Integer
 
-        ' The reason codes are cached in mIDOID on the first call and reused by every later call,
-        ' whatever M_KBN is then. M_KBN only decides which extra CHRnn ID is read while the cache
-        ' is still empty. Nothing in this module clears the cache.
-        If mIDOID Is Nothing OrElse mIDOID.Count < 1 Then
+        ' The reason codes are cached in mIDOID and reused by later calls with the same M_KBN.
+        ' M_KBN decides which extra CHRnn ID is read, and a call with a different M_KBN reloads
+        ' the cache. Nothing in this module clears the cache.
+        If mIDOID Is Nothing OrElse mIDOID.Count < 1 OrElse mIDOKBN <> M_KBN Then
             GET_MOVEDATA_GLOBAL = False
 
             ' 異動事由コードの取得
@@ -1354,6 +1356,7 @@ Public Module Module1
 
             ReDim mIDOID(0 To YDsSQL.Rows.Count - 1)
             mIDOID = sTmp
+            mIDOKBN = M_KBN
         Else
             ReDim sTmp(mIDOID.Count)
             sTmp = mIDOID
@@ -1730,6 +1733,7 @@ Public Module Module1
 
         ' Select returns an empty array when nothing matches, so the upper bound is -1 and the
         ' count is 0.
+        If Left(strWHERE, 5) = " AND " Then strWHERE = Mid(strWHERE, 6)
         pRow = pTable.Select(strWHERE)
         If pRow Is Nothing = False Then
             D_CNT = pRow.GetUpperBound(0) + 1
