@@ -580,7 +580,7 @@ Public Class SettingBasis
                     ' The prior row's UpdateUser is added to the key, so the UPDATE matches only
                     ' if no other user saved this row since datBefore was read. The call passes no
                     ' INSERT, so a miss gives the other-user message.
-                    strWheres = strWheres & " AND UpdateUser=" & GetSqlStringValue(GetString(datRows(0)("UpdateUser")))
+                    strWheres = strWheres & " AND " & getSqlWhereFromDataRow(New String() {"UpdateUser"}, datRows(0))
                     blnIsSuccess = ExecuteSql(dbCommand, intRetryCount, _
                                             GetSqlTextForUpdateG(strFields, strValues, strWheres), _
                                             Nothing, Nothing)
@@ -607,7 +607,7 @@ Public Class SettingBasis
                                     datBefore.Rows(no))
                     If datUpdate.Select(strWheres).Length < 1 Then
                         ' Deletions carry the same UpdateUser guard as updates.
-                        strWheres = strWheres & " AND UpdateUser=" & GetSqlStringValue(GetString(datBefore.Rows(no)("UpdateUser")))
+                        strWheres = strWheres & " AND " & getSqlWhereFromDataRow(New String() {"UpdateUser"}, datBefore.Rows(no))
                         blnIsSuccess = ExecuteSql(dbCommand, intRetryCount, _
                                                 Nothing, _
                                                 Nothing, _
