@@ -125,7 +125,7 @@ Partial Public Class SystemSetting
     Private Sub getAcceptExecuteUseDefault(ByRef tblGeneral As DataTable)
         Dim rows() As DataRow = tblGeneral.Select("[ID]='WKU20' AND [CodeI]=101")
         If rows.Length > 0 Then
-            mAcceptExecuteUseDefault(1) = True
+            mAcceptExecuteUseDefault(1) = (Me.GetInteger(rows(0)("DataI")) = 1)
         End If
         rows = Nothing
     End Sub
@@ -449,7 +449,7 @@ Partial Public Class SystemSetting
                 ' Truncating division drops the place, so 2015 gives 2000 (JP) and 1007 gives 1000
                 ' (GG). Values of 3000 or more match no case and leave the kind and place
                 ' unchanged.
-                Select Case intValue \ 1000 * 1000
+                Select Case (intValue \ 1000) * 1000
                     Case 1000
                         mAcceptExecuteDay(1) = AcceptExecuteDayKind.GG
                         mAcceptPlaceExecuteDay(1) = intPlace
