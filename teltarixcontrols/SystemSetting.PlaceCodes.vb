@@ -370,9 +370,9 @@ Partial Public Class SystemSetting
                     ' and current total 520 with c_ad "12" give 512, while an unreadable c_ad
                     ' keeps 520.
                     Me.mPlaceHomeCode(1) = Me.GetInteger(rd(0)("c_ad"), Me.mPlaceHomeCode(1) - intCode) + intCode
-                    ' The raw offset from key 08 is kept here, so after a read the total always
+                    ' The offset is the total less the key 07 base, so after a read the total always
                     ' equals the key 07 base plus this offset.
-                    Me.mPlaceHomeCode2(1) = Me.GetInteger(rd(0)("c_ad"))
+                    Me.mPlaceHomeCode2(1) = Me.mPlaceHomeCode(1) - intCode
                     ' A negative total resets base, offset and total to 0 together rather than
                     ' keeping some of them.
                     If Me.mPlaceHomeCode(1) < 0 Then
