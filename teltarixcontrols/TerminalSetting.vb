@@ -628,7 +628,7 @@ Public Class TerminalSetting
         End If
 
         If appExcep IsNot Nothing Then
-            Me.propertyValuesCopy(1, 0)
+            Me.propertyValuesCopy(0, 1)
             Throw appExcep
         End If
 
@@ -1184,7 +1184,7 @@ Public Class TerminalSetting
 
         intIndex = getIndex(rowData)
         If intIndex >= 0 Then
-            mUseTerminalPluralWard(1) = (GetInteger(rowData(0)("DataI")) = 1)
+            mUseTerminalPluralWard(1) = (GetInteger(rowData(intIndex)("DataI")) = 1)
         End If
 
     End Sub
@@ -1217,7 +1217,7 @@ Public Class TerminalSetting
 
         intIndex = getIndex(rowData)
         If intIndex >= 0 Then
-            mBA7NCooperation(1) = (GetInteger(rowData(0)("DataI")) = 1)
+            mBA7NCooperation(1) = (GetInteger(rowData(intIndex)("DataI")) = 1)
         End If
 
     End Sub
