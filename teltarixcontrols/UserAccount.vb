@@ -821,6 +821,9 @@ Public Class UserAccount
                     Next
 
                 Catch ex As Exception
+                    If AppGlobal.DB.IsOpened Then
+                        AppGlobal.DB.CloseConnection(False)
+                    End If
                     Throw New ExceptionCommon( _
                        "グループ情報取得中にエラーが発生しました。", _
                        ex)
@@ -1403,55 +1406,55 @@ Public Class UserAccount
                 Select Case mRestrictMasterIndex(intRecord)
                     Case UserAccount.CONTENTS_INDEX_MASTER
                         '0 = 情報修正
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("R情報修正"))) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("R情報修正")) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 1
                         '1 = 情報修正
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("R情報修正"))) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("R情報修正")) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 2
                         '2 = 情報修正
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("R情報修正"))) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("R情報修正")) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 3
                         '3 = 情報修正
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("R情報修正"))) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("R情報修正")) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 10
                         '4 = Rマスタ登録
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rマスタ登録"))) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rマスタ登録")) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 11
                         '5 = Rマスタ登録
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rマスタ登録"))) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rマスタ登録")) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 12
                         '6 = Rマスタ登録
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rマスタ登録"))) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rマスタ登録")) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 13
                         '7 = Rマスタ登録
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rマスタ登録"))) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rマスタ登録")) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 20
                         '8 = Rホスト連携
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rホスト連携"))) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rホスト連携")) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 21
                         '9 = Rホスト連携
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rホスト連携"))) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rホスト連携")) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 22
                         '10 = Rホスト連携
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rホスト連携"))) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rホスト連携")) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 23
                         '11 = Rホスト連携
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rホスト連携"))) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rホスト連携")) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 24
                         '12 = Rホスト連携
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rホスト連携"))) And UserAccountCheckBoxMaster.Bit100000_Check) = UserAccountCheckBoxMaster.Bit100000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rホスト連携")) And UserAccountCheckBoxMaster.Bit100000_Check) = UserAccountCheckBoxMaster.Bit100000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 30
                         '13 = Rサーバー管理
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rサーバー管理"))) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rサーバー管理")) And UserAccountCheckBoxMaster.Bit0010_Check) = UserAccountCheckBoxMaster.Bit0010_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 31
                         '14 = Rサーバー管理
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rサーバー管理"))) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rサーバー管理")) And UserAccountCheckBoxMaster.Bit0100_Check) = UserAccountCheckBoxMaster.Bit0100_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 32
                         '15 = Rサーバー管理
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rサーバー管理"))) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rサーバー管理")) And UserAccountCheckBoxMaster.Bit1000_Check) = UserAccountCheckBoxMaster.Bit1000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 33
                         '16 = Rサーバー管理
-                        mRestrictMaster(intRecord) = ((CByte(CBool(datRow("Rサーバー管理"))) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
+                        mRestrictMaster(intRecord) = ((CInt(datRow("Rサーバー管理")) And UserAccountCheckBoxMaster.Bit10000_Check) = UserAccountCheckBoxMaster.Bit10000_Check)
                     Case UserAccount.CONTENTS_INDEX_MASTER + 100
                         '17 = Rバーコード設計
                         mRestrictMaster(intRecord) = datRow("Rバーコード設計")
