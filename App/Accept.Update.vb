@@ -634,13 +634,13 @@ Partial Public Class Accept
                 ' With proxy voting ("3"), the proxy fields are written only when a non-empty
                 ' DeputyCode exists. Any other method resets all three proxy columns with the
                 ' literal SQL NULL, which does not go through GetSqlStringValue.
-                If Me.VoteWay.Equals("3") Then
+                If "3".Equals(Me.VoteWay) Then
                     If Not Me.DeputyCode Is Nothing AndAlso Me.DeputyCode.Length > 0 Then
                         altSqlVoteInfo.Add({"代理事由", Me.GetSqlStringValue(Me.DeputyCode)})
                         altSqlVoteInfo.Add({"代理補助者氏名１", Me.GetSqlStringValue(Me.DeputyName(0))})
                         altSqlVoteInfo.Add({"代理補助者氏名２", Me.GetSqlStringValue(Me.DeputyName(1))})
                     End If
-                Else
+                ElseIf Me.VoteWay IsNot Nothing Then
                     ' 代理以外は初期化
                     altSqlVoteInfo.Add({"代理事由", "NULL"})
                     altSqlVoteInfo.Add({"代理補助者氏名１", "NULL"})
