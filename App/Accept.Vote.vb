@@ -391,7 +391,11 @@ Partial Public Class Accept
             alSqlFieldList.Add(New String() {"投票状態", Me.GetSqlStringValue("10")})
         End If
 
-        strHostName = System.Net.Dns.GetHostEntry(System.Web.HttpContext.Current.Request.ServerVariables("REMOTE_ADDR")).HostName
+        Try
+            strHostName = System.Net.Dns.GetHostEntry(System.Web.HttpContext.Current.Request.ServerVariables("REMOTE_ADDR")).HostName
+        Catch ex As System.Net.Sockets.SocketException
+            strHostName = System.Web.HttpContext.Current.Request.ServerVariables("REMOTE_ADDR")
+        End Try
 
         If Me.mCheckListBefore Then
             '名簿対照処理情報反映
