@@ -253,7 +253,7 @@ Partial Public Class Accept
                         lblChangeState.Text &= "<br />"
                     End If
                     '表示
-                    lblChangeState.Text &= listState.Item(i1).ToString
+                    lblChangeState.Text &= System.Web.HttpUtility.HtmlEncode(listState.Item(i1).ToString)
                 Next
                 ' One colour applies to the whole history label, not to single lines.
                 lblChangeState.ForeColor = rsltColor
