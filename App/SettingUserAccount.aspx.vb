@@ -1017,6 +1017,8 @@ Partial Class SettingUserAccount
                     End If
                 Next
 
+            Else
+                sbWord.Append("グループ情報が登録されていません。")
             End If
 
         End If
@@ -1149,6 +1151,10 @@ Partial Class SettingUserAccount
             End If
 
         End Try
+
+        If Not err Is Nothing Then
+            Throw err
+        End If
 
     End Function
 
