@@ -922,7 +922,7 @@ Partial Public Class VoterList
             If Trim(Me._i_junjo_1.Text) <> "" Then
                 If Val(Me._i_junjo_1.Text) > dt.Rows.Count - 1 Then
                     MaxRec = dt.Rows.Count - 1
-                ElseIf Val(Me._i_junjo_0.Text) >= 1 Then
+                ElseIf Val(Me._i_junjo_1.Text) >= 1 Then
                     MaxRec = CInt(Val(Me._i_junjo_1.Text) - 1)
                 Else
                     MaxRec = CInt(Val(Me._i_junjo_1.Text))
@@ -1532,11 +1532,13 @@ M_NEXI:
         Dim mSenkyoMei As ArrayList
         mSenkyoMei = CType(Session("SenkyoMei"), ArrayList)
         ' Member fields start over on each request, so the election count and table kept by
-        ' Page_Load are read back from the session. This needs SenkyoMei to exist, which Page_Load
-        ' stores only when the day has at least one election. The count must be a boxed Short for
-        ' DirectCast.
-        mSenCNT = DirectCast(mSenkyoMei(0), Short)
-        mSenkuoInf = CType(mSenkyoMei(1), String(,))
+        ' Page_Load are read back from the session. Page_Load stores SenkyoMei only when the day
+        ' has at least one election; otherwise the defaults stay. The count must be a boxed Short
+        ' for DirectCast.
+        If mSenkyoMei IsNot Nothing Then
+            mSenCNT = DirectCast(mSenkyoMei(0), Short)
+            mSenkuoInf = CType(mSenkyoMei(1), String(,))
+        End If
         If Me._optKeishiki_0.Checked = True Then
             If CreateTempData() = True Then
                 errorNo = 4
@@ -1652,6 +1654,9 @@ M_NEXI:
                 dt = Nothing
             End If
         End Try
+        If errEx IsNot Nothing Then
+            Throw errEx
+        End If
     End Function
 
     Protected Sub Cmb_Senkyo_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cmb_Senkyo.SelectedIndexChanged
