@@ -216,6 +216,7 @@ Public Class VoterListResult
                 Font_Family = personalFont.Name     'フォントネーム
                 Font_Size = CType(personalFont.Size, Integer)
             End If
+            personalFont.Dispose()
         End If
 
     End Sub
