@@ -130,10 +130,11 @@ Public Class AcceptActionTests
 
     <Fact>
     Public Sub ProxyWritesTheReasonAndHelpersChosenInThePrompt()
-        Using web As WebSession = Open("1-1-4-3")   ' 2003, voted for 市長選挙 by proxy (投票方法 3)
+        Using web As WebSession = Open("1-1-4-3")   ' 2003, voted for 市長選挙 by proxy (投票方法 3) with one helper
             Dim html As String = web.Post("btn8", Tick(0))
             Assert.Single(Text.RegularExpressions.Regex.Matches(html, "jPromptDeputy\(").Cast(Of Object)())
             Assert.Contains("身体の故障", html)
+            Assert.Contains("""DeputyName"":[{""NameDeputy1"":""補助花子"",""NameDeputy2"":""""}]", html)   ' the helper of the earlier proxy vote, paired with no second one
             Assert.DoesNotContain(".focus(,", html)
             web.SetCookie("DeputyInfo", "true")
             web.SetCookie("DeputyValue", Uri.EscapeDataString("{""DeputyReason"":""1"",""Deputy1"":""補助　一郎"",""Deputy2"":""補助　二郎""}"))
