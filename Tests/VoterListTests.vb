@@ -91,6 +91,9 @@ Public Class VoterListTests
             ' Positions are 1-based and the end stops at the last row.
             web.Post("btnBack")
             Assert.Equal({"3|", "2|"}, Rows(Show(web, "_i_junjo_0", "2", "_i_junjo_1", "9")).Select(Function(r) r.Substring(0, 2)))
+            ' A start of 0 counts from the first row, and the end stays 1-based.
+            web.Post("btnBack")
+            Assert.Equal("青木 井上", Names(Show(web, "_i_junjo_0", "0", "_i_junjo_1", "2", "Cmb_sort", "受付順位 昇順")))
         End Using
     End Sub
 
