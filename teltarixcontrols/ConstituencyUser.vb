@@ -152,7 +152,6 @@ Public Class ConstituencyUser
             bRet = True
         Catch expError As System.Exception
             pException = New ExceptionCommon("投票所情報の取得中にエラーが発生しました。", expError)
-            If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
         Finally
             If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
         End Try

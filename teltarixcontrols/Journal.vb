@@ -474,9 +474,9 @@ Public Class Journal
                         lblName = pJournal.Rows(i).Cells(1).FindControl("lblBasisName" & i)
                         lblState = pJournal.Rows(i).Cells(2).FindControl("lblBasisState" & i)
 
-                        ' Row 0 is blanked on this path only while no entry has been added. AddItem's in-place update test reads
-                        ' mLabelState(0).Text, so this decides whether the next entry for the same
-                        ' person overwrites row 0 or pushes a new row.
+                        ' Row 0 is blanked on this path only while no entry has been added. AddItem's
+                        ' in-place update test reads mLabelState(0).Text, so this decides whether the
+                        ' next entry for the same person overwrites row 0 or pushes a new row.
                         If i = 0 AndAlso mLastPersonNumber = Long.MinValue Then
                             lblTime.Text = String.Empty
                             lblName.Text = String.Empty
