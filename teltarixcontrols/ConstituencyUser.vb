@@ -176,8 +176,9 @@ Public Class ConstituencyUser
             End If
         Catch expError As System.Exception
             Dim expMsg As New ExceptionCommon("投票所情報の取得中にエラーが発生しました。", expError)
-            If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
             Throw expMsg
+        Finally
+            If dataTable Is Nothing = False Then dataTable.Dispose() : dataTable = Nothing
         End Try
         Return pollsName
     End Function
