@@ -54,6 +54,15 @@ namespace ASP
             }
         }
 
+        public void Application_PostAcquireRequestState(object sender, EventArgs e)
+        {
+            // A page with session state is served only after Login.aspx has set LoginMode; Login.aspx removes it again when it is shown.
+            if (Context.Session != null && Session["LoginMode"] == null && Request.FilePath != Request.ApplicationPath.TrimEnd('/') + "/Login.aspx")
+            {
+                Response.Redirect(Request.ApplicationPath.TrimEnd('/') + "/Login.aspx");
+            }
+        }
+
         [global::System.Diagnostics.DebuggerNonUserCode()]
         public global_asax() 
         {

@@ -323,6 +323,7 @@ Partial Public Class Login
 
         ' アカウント設定画面へ
         If lLoginID.Equals(SET_ACCOUNT_ID) Then
+            Session("LoginMode") = True
             Response.Redirect("SettingUserAccount.aspx", False)
             Exit Sub
         End If

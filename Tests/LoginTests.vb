@@ -61,9 +61,12 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub RequestWithoutInAppRefererIsSentToLogin()
+    Public Sub RequestWithoutLoginIsSentToLoginWhateverItsReferer()
         Using client As New Net.Http.HttpClient()
             Dim response = client.GetAsync(mHost.BaseUrl & "VoterList.aspx").Result
+            Assert.EndsWith("/App/Login.aspx", response.RequestMessage.RequestUri.AbsolutePath)
+            client.DefaultRequestHeaders.Referrer = New Uri(mHost.BaseUrl & "Accept.aspx")
+            response = client.GetAsync(mHost.BaseUrl & "VoterList.aspx").Result
             Assert.EndsWith("/App/Login.aspx", response.RequestMessage.RequestUri.AbsolutePath)
         End Using
     End Sub

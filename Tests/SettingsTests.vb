@@ -140,7 +140,7 @@ Public Class SettingsTests
     <InlineData("SettingArea.aspx", "エリア設定")>
     <InlineData("SettingPolls.aspx", "投票所設定")>
     Public Sub EmptySettingPageOpens(ByVal page As String, ByVal title As String)
-        Using web As WebSession = mHost.NewSession()
+        Using web As WebSession = mHost.LogIn("goma", "")
             Dim html As String = web.Get(page)
             Assert.Equal(Net.HttpStatusCode.OK, web.Status)
             Assert.EndsWith("/App/" & page, web.Url.AbsolutePath)
