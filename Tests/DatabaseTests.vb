@@ -50,6 +50,18 @@ Public Class DatabaseTests
         Assert.Contains("nothing", ex.Message)
     End Sub
 
+    <Fact>
+    Public Sub HasTableAnswersEachNameAndClosesTheConnectionItOpened()
+        Dim db As New Database
+        db.CreatConnection(DatabaseKind.SqlServer)   ' a kind given outright leaves Kind at None
+        Try
+            Assert.Equal({True, False}, db.HasTable({"SENCOM", "nothing"}))
+            Assert.False(db.IsOpened(DatabaseKind.SqlServer))
+        Finally
+            db.DestroyConnection(DatabaseKind.SqlServer)
+        End Try
+    End Sub
+
     ''' <summary>Runs one write as the pages do: GetDataTransaction, GetDataCommand, then Commit or Rollback.</summary>
     Private Function WriteInTransaction(ByVal sql As String, ByVal commit As Boolean) As Integer
         AppGlobal.DB.OpenConnection(False)

@@ -167,7 +167,7 @@ Public Class Database
         Try
             ' MessageDialogErrorException is passed through unchanged. Any other exception is
             ' wrapped in ExceptionDbConnect with its message kept.
-            Select Case mKind
+            Select Case enmKind
                 Case DatabaseKind.SqlServer
                     Call mSql.CloseConnection(False)
             End Select
@@ -1472,8 +1472,8 @@ Public Class Database
 
         ' The ByRef output arrays are allocated here. Tables not found, or all tables when an
         ' error occurs, keep the defaults of an empty schema and False.
-        ReDim strSchemaNames(strTableNames.Length)
-        ReDim bolHasTables(strTableNames.Length)
+        ReDim strSchemaNames(strTableNames.Length - 1)
+        ReDim bolHasTables(strTableNames.Length - 1)
         For i = 0 To strTableNames.Length - 1
             strSchemaNames(i) = String.Empty
             bolHasTables(i) = False
@@ -1543,7 +1543,7 @@ Public Class Database
 
         If blnConnectionCreate Then
             Try
-                Me.CloseConnection()
+                Me.CloseConnection(enmKind)
 
             Catch ex As MessageDialogErrorException
                 ' The first error wins. A close failure is reported only when the lookup itself
