@@ -25,6 +25,7 @@ Public Class LibraryRuleTests
         Assert.Equal(String.Empty, fmt.IntDateSprit(-1))
         Assert.Equal("20190501", fmt.ToGG(New Date(2019, 5, 1), FormatValue.GGDATE_NUMBER))
         Assert.Equal("2019/05/01", fmt.ToGG("2019/5/1"))
+        Assert.False(fmt.TryParseDate("abc", New Date))
     End Sub
 
     <Fact>

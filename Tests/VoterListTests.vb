@@ -57,11 +57,11 @@ Public Class VoterListTests
             Assert.EndsWith("/App/VoterListResult.aspx", web.Url.AbsolutePath)
             Assert.Equal("青木 井上 上田 遠藤", Names(html))
             Assert.Equal({"001-001-001-02|井上　花子|S60.05.05|女|中央町1-2|衆議院選挙|当日受付|当日", "|||||国民審査|当日受付|代理投票",
-                          "001-001-001-03|上田　次郎|H2.03.03|男|中央町1-3|国民審査|当日受付|当日"}, Rows(html).Skip(2).Take(3))
+                          "001-001-001-03|上田　次郎|H02.03.03|男|中央町1-3|国民審査|当日受付|当日"}, Rows(html).Skip(2).Take(3))
             Assert.Equal(7, Rows(html).Count)
             web.Post("btnBack")
             html = Show(web, "Chk_fuzai_5", "on")
-            Assert.EndsWith("|上田　次郎|H2.03.03|男|中央町1-3|衆議院選挙|当日受付|期日前", Rows(html)(4))
+            Assert.EndsWith("|上田　次郎|H02.03.03|男|中央町1-3|衆議院選挙|当日受付|期日前", Rows(html)(4))
             Assert.Equal(8, Rows(html).Count)
         End Using
     End Sub
@@ -83,7 +83,7 @@ Public Class VoterListTests
         Using web As WebSession = Open()
             Assert.Equal("3", WebSession.FormFields(web.Html)("_i_junjo_1"))
             Dim html As String = Show(web)
-            Assert.Equal("1|001-001-001-01|青木　一郎|S45.01.01|男|R7.07.20 08:10|衆議院選挙|当日受付|当日", Rows(html)(0))
+            Assert.Equal("1|001-001-001-01|青木　一郎|S45.01.01|男|R07.07.20 08:10|衆議院選挙|当日受付|当日", Rows(html)(0))
             Assert.Equal("青木 井上 遠藤", Names(html))
             web.Post("btnBack")
             Assert.Equal({"3|", "2|", "1|"}, Rows(Show(web, "Cmb_sort", "受付順位 降順")).Select(Function(r) r.Substring(0, 2)))
@@ -116,7 +116,7 @@ Public Class VoterListTests
             Assert.Equal("4", WebSession.FormFields(web.Html)("_i_junjo_1"))
             Dim html As String = Show(web)
             Assert.Equal("青木 井上 上田 遠藤", Names(html))
-            Assert.Equal("4|001-001-002-01|遠藤　三郎|S35.06.06|男|R7.07.20 20:45|国民審査|当日受付|当日", Rows(html)(3))
+            Assert.Equal("4|001-001-002-01|遠藤　三郎|S35.06.06|男|R07.07.20 20:45|国民審査|当日受付|当日", Rows(html)(3))
         End Using
     End Sub
 

@@ -731,8 +731,8 @@ Public Class FormatValue
             Try
                 datDate = TryDateParseJP(strDate)
                 ' TryDateParseJP returns Date.MinValue rather than throwing when no era name is
-                ' found, so this can report success with that value.
-                blnResults = True
+                ' found, which is no date.
+                blnResults = datDate <> Date.MinValue
             Catch ex As Exception
             End Try
         End If
@@ -1051,7 +1051,7 @@ Public Class FormatValue
         If Not Integer.TryParse(pInput.ToString(GGDATE_NUMBER), pDate) Then Return strResult
 
         ' gyy must be replaced before gy, or "gyy" would turn into "yyyyy". The era year that
-        ' later takes the place of these four digits is never zero-padded, even for gyy.
+        ' later takes the place of these four digits is zero-padded to two digits for gyy.
         strFormatText = pFormat.Replace("gyy", "yyyy").Replace("gy", "yyyy")
         ' This is formatted with the current thread culture, not FormatGG.
         strGGDate = pInput.ToString(strFormatText)
@@ -1074,7 +1074,7 @@ Public Class FormatValue
                 ' of those four characters is replaced. For example, with an era starting
                 ' 19890108, the date 1995/03/15 and JPDATE_NORMAL, "1995年3月15日" becomes the era
                 ' name followed by "7年3月15日".
-                strResult = strGGDate.Replace(strGGDate.Substring(0, 4), strResult & intJPYear.ToString)
+                strResult = strGGDate.Replace(strGGDate.Substring(0, 4), strResult & intJPYear.ToString(If(pFormat.IndexOf("gyy") >= 0, "00", "0")))
                 If intJPYear.Equals(1) Then
                     If pIsFirst Then
                         strResult = strResult.Replace("1年", "元年")
