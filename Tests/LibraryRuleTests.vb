@@ -29,6 +29,13 @@ Public Class LibraryRuleTests
     End Sub
 
     <Fact>
+    Public Sub ElectionsOfOneDaySortByIDEvenWhenOneIsUnset()
+        Dim elections As ElectionData() = {New ElectionData With {.ExecuteDay = #10/27/2024#, .ID = 2}, New ElectionData With {.ExecuteDay = #10/27/2024#}}
+        Array.Sort(elections)
+        Assert.Equal({Integer.MinValue, 2}, elections.Select(Function(e) e.ID).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub FormatValueParsesNumbersStrictly()
         Dim fmt As New FormatValue
         Dim value As Integer = 5

@@ -130,7 +130,7 @@ Public Class ElectionData
             ' 0 days. Negative results put this election earlier.
             intRtn = Me.ExecuteDay.Subtract(datOther.ExecuteDay).Days
             If intRtn = 0 Then
-                intRtn = Me.ID - datOther.ID
+                intRtn = Me.ID.CompareTo(datOther.ID)
             End If
         Else
             ' A non-ElectionData argument, including Nothing, ranks as equal rather than raising
