@@ -495,8 +495,8 @@ Partial Class VoteStateList
             End While
 
             While .Columns.Count() < col
-                .Columns.Add(.Columns(.Columns.Count() - 1))
-                pTurnoutRateGV.Columns.Add(pTurnoutRateGV.Columns(pTurnoutRateGV.Columns.Count() - 1))
+                .Columns.Add(New BoundField With {.DataField = "C" & .Columns.Count()})
+                pTurnoutRateGV.Columns.Add(New BoundField With {.DataField = "C" & pTurnoutRateGV.Columns.Count()})
             End While
             'Col  ROW が同じ場合 変更なしで設定完了
 

@@ -597,8 +597,8 @@ Partial Public Class VoteStateList
             objGV_2.Columns.RemoveAt(objGV_2.Columns.Count - 1)
         End While
         Do While (objGV.Columns.Count < nCount)
-            objGV.Columns.Add(objGV.Columns(objGV.Columns.Count - 1))
-            objGV_2.Columns.Add(objGV_2.Columns(objGV_2.Columns.Count - 1))
+            objGV.Columns.Add(New BoundField With {.DataField = "C" & objGV.Columns.Count})
+            objGV_2.Columns.Add(New BoundField With {.DataField = "C" & objGV_2.Columns.Count})
         Loop
 
         ' 1列目にヘッダー行は不要

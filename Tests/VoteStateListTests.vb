@@ -113,6 +113,20 @@ Public Class VoteStateListTests
     End Sub
 
     <Fact>
+    Public Sub MoreReportingTimesThanTheMarkupHasColumnsGetColumnsOfTheirOwn()
+        Try
+            mHost.Query("INSERT INTO [汎用マスタ] ([ID],[CodeI],[DataD]) VALUES " & String.Join(",", Enumerable.Range(5, 21).Select(Function(i) $"('TIM20',{i},'1900/01/01 20:{i - 4:00}:00')")) & ";")
+            Using web As WebSession = Open()
+                Dim html As String = Count(web, "001", "1", "TimeRadioButton")
+                Assert.Contains("<th scope=""col"">20:21</th>", html)
+                Assert.Equal(3 + 25, Rows(html, "TurnoutGV")(0).Split("|"c).Length)
+            End Using
+        Finally
+            mHost.Query("DELETE FROM [汎用マスタ] WHERE [ID]='TIM20' AND [CodeI]>4;")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CloseReturnsToAccept()
         Using web As WebSession = Open()
             Count(web, "001", "1", "TimeRadioButton")
