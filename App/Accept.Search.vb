@@ -598,10 +598,10 @@ Partial Public Class Accept
                             End If
 
                             'これで再発行入力可！
-                            isCanReissue = True
+                            isCanReissue = Not isCheckResult
 
                             '１つでも処理可能であればＯＫ
-                            Exit For
+                            If isCanReissue Then Exit For
                         End If
                     End If
                 End If
