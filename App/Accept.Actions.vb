@@ -32,9 +32,9 @@ Partial Public Class Accept
         '状態遷移チェック
         bolOK = Me.Cancel()
         If bolOK = True Then
-            ' Vote counters are adjusted only from the voter list view. Other views still refresh
-            ' after a successful cancel.
-            If Me.Index = FormIndex.当日_投票 Then
+            ' Vote counters are adjusted only from the voter list view, when they are passed. Other
+            ' views still refresh after a successful cancel.
+            If Me.Index = FormIndex.当日_投票 AndAlso wVoteM IsNot Nothing AndAlso wVoteF IsNot Nothing Then
 
                 Dim kbn As Integer = GetInteger(DataVoter("性別"))
                 Dim wListVote As New ArrayList
@@ -680,7 +680,7 @@ Partial Public Class Accept
             End If
         Next
 
-        If strWhereBackup.Length < 1 Then
+        If strWhereBackup.Length < 1 And intErrorIndex < 0 Then
             Return True
         ElseIf intErrorIndex >= 0 Then
             AppGlobal.Msg.Show(Me, intMessageID)   '入力エラーです。
