@@ -343,9 +343,6 @@ p_exit:
                 bolIsNull = strTest.Trim().Length < 1
             End If
             If Not bolIsNull Then intResult = inti : Exit For
-            ' Every null or blank row still records its index, so when no row qualifies the last
-            ' index is returned; -1 comes only from a null or empty array.
-            intResult = inti
         Next inti
 
 p_exit:
@@ -559,7 +556,7 @@ p_exit:
     '''  文字列をSQL文向け形式へ変換する
     ''' </summary>
     ''' <param name="strWord">[入]変換する単語</param>
-    ''' <param name="intKind">[入]0 前方一致 正の値 中間一致 負の値 後方一致</param>
+    ''' <param name="intKind">[入]0 前方一致 正の値 後方一致 負の値 中間一致</param>
     ''' <returns>SQL文</returns>
     ''' <remarks>入力文字列内の'は2重に'''へと変換</remarks>
     Protected Function GetSqlOutWild(ByVal strWord As String, ByRef intKind As Integer) As String
@@ -591,10 +588,10 @@ p_exit:
                     '前方一致の場合
                     strWord = strWord & "%"
                 ElseIf intKind > 0 Then
-                    '中間一致の場合
+                    '後方一致の場合
                     strWord = "%" & strWord
                 Else
-                    '後方一致の場合
+                    '中間一致の場合
                     strWord = "%" & strWord & "%"
                 End If
 
@@ -637,10 +634,10 @@ p_exit:
                     '前方一致の場合
                     strWord = "'" & strWord & "%'"
                 ElseIf intKind > 0 Then
-                    '中間一致の場合
+                    '後方一致の場合
                     strWord = "'%" & strWord & "'"
                 Else
-                    '後方一致の場合
+                    '中間一致の場合
                     strWord = "'%" & strWord & "%'"
                 End If
 
