@@ -136,9 +136,10 @@ Partial Public Class AcceptAddDeputy
                     Me.ShowErrorBox(AppGlobal.User, "代理補助者氏名の取得中にエラーが発生しました。", expError, strSql)
                 End If
 
-                ' The vote info is consulted only when the owner's slot is Nothing; otherwise
-                ' SelectedName1 stays empty.
+                ' The vote info is consulted only when the owner's slot is Nothing; otherwise the
+                ' owner's name is selected.
                 If Not Me.mOwner.DeputyName(0) Is Nothing Then
+                    selected_deputy_name1 = Me.mOwner.DeputyName(0)
                 Else
                     Dim datDeputyName1() As DataRow = datVoteInfo.Select("[代理補助者氏名１] IS NOT NULL AND [取消日時] IS NULL")
                     If datDeputyName1.Length() > 0 Then
@@ -147,6 +148,7 @@ Partial Public Class AcceptAddDeputy
                 End If
 
                 If Not Me.mOwner.DeputyName(1) Is Nothing Then
+                    selected_deputy_name2 = Me.mOwner.DeputyName(1)
                 Else
                     Dim datDeputyName2() As DataRow = datVoteInfo.Select("[代理補助者氏名２] IS NOT NULL AND [取消日時] IS NULL")
                     If datDeputyName2.Length() > 0 Then
