@@ -57,9 +57,10 @@ namespace ASP
         public void Application_PostAcquireRequestState(object sender, EventArgs e)
         {
             // A page with session state is served only after Login.aspx has set LoginMode; Login.aspx removes it again when it is shown.
-            if (Context.Session != null && Session["LoginMode"] == null && Request.FilePath != Request.ApplicationPath.TrimEnd('/') + "/Login.aspx")
+            System.String sLoginPage = Request.ApplicationPath.TrimEnd('/') + "/Login.aspx";
+            if (Context.Session != null && Session["LoginMode"] == null && Request.FilePath != sLoginPage)
             {
-                Response.Redirect(Request.ApplicationPath.TrimEnd('/') + "/Login.aspx");
+                Response.Redirect(sLoginPage);
             }
         }
 
